@@ -225,6 +225,7 @@ namespace Archive_Importer
             this.butBrowse.TabIndex = 3;
             this.butBrowse.Text = "Browse";
             this.butBrowse.VisualStyleManager = this.VisualStyleManager1;
+            this.butBrowse.Click += new System.EventHandler(this.butBrowse_Click);
             // 
             // FolderBrowserDialog1
             // 

@@ -113,6 +113,16 @@ namespace Archive_Importer
           Refresh_Available();
         }
 
+        private void butBrowse_Click(object sender, EventArgs e)
+        {
+          FolderBrowserDialog1.SelectedPath = editPath.Text;
+          if (FolderBrowserDialog1.ShowDialog() == DialogResult.OK)
+          {
+            editPath.Text = FolderBrowserDialog1.SelectedPath;
+          }
+          Refresh_Available();
+        }
+
         private void UiButton1_Click(object sender, EventArgs e)
         {
           Close();
