@@ -147,7 +147,7 @@ Partial Public Class Form1
         comboDatabase.SelectedIndex = comboDatabase.Items.Count - 1
 
         Dim sqlConnect As New System.Data.SqlClient.SqlConnection("Data Source=""" + comboServers.Text + """;" + _
-                                                                  IIf(chkTrusted.Checked, "Integrated Security=True;", "User Id="""";Password="""";"))
+                                                                  IIf(chkTrusted.Checked, "Integrated Security=True;", "User Id=""" & textUsername.Text.Trim & """;Password=""" & textPassword.Text.Trim & """;"))
         ' On any failure the list keeps only the saved database, and no error is shown.
         Try
             sqlConnect.Open()

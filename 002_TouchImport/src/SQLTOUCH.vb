@@ -419,7 +419,7 @@ Partial Module SQL
 
         ' Matches on both the selling line and the alternate code, so the same code attached to a
         ' different selling line is not found.
-        cmdStockAltFind = New SqlCommand("SELECT ALTSKU FROM touch_Stockalt WHERE StockSellId=@StockSellId AND ALTSKU=@Altsku", cnnSql)
+        cmdStockAltFind = New SqlCommand("SELECT ALTSKU FROM Touch_SellAlt WHERE StockSellId=@StockSellId AND ALTSKU=@Altsku", cnnSql)
         cmdStockAltFind.Parameters.Add("@StockSellId", SqlDbType.UniqueIdentifier)
         cmdStockAltFind.Parameters.Add("@ALTSKU", SqlDbType.VarChar)
 

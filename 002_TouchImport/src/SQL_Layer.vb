@@ -314,9 +314,9 @@ Partial Module SQL
         cmdTouchQuestionFind = New SqlCommand("SELECT QuestionIdx FROM TOUCH_Question WHERE Cuniqueid=@Cuniqueid", cnnSql)
         cmdTouchQuestionFind.Parameters.Add("@Cuniqueid", SqlDbType.VarChar)
 
-        ' This matches the Number column with a BigInt value, whereas the other ...85 lookups
-        ' match a VarChar id.
-        cmdTouchQuestionFind85 = New SqlCommand("SELECT QuestionIdx FROM TOUCH_Question WHERE Number=@Number", cnnSql)
+        ' This matches the QuestionNumber column with a BigInt value, whereas the other ...85
+        ' lookups match a VarChar id.
+        cmdTouchQuestionFind85 = New SqlCommand("SELECT QuestionIdx FROM TOUCH_Question WHERE QuestionNumber=@Number", cnnSql)
         cmdTouchQuestionFind85.Parameters.Add("@Number", SqlDbType.BigInt)
 
         '-- Insert TOUCH Question Choice SQL command

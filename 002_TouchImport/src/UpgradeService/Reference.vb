@@ -315,6 +315,9 @@ Namespace UpgradeService
         End Function
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub UpgradeCheckCompletedEventHandler(ByVal sender As Object, ByVal e As UpgradeCheckCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -342,6 +345,9 @@ Namespace UpgradeService
         End Property
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub Get_Update_ListCompletedEventHandler(ByVal sender As Object, ByVal e As Get_Update_ListCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -365,6 +371,9 @@ Namespace UpgradeService
         End Property
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub Delete_Update_ItemCompletedEventHandler(ByVal sender As Object, ByVal e As Delete_Update_ItemCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -387,6 +396,9 @@ Namespace UpgradeService
         End Property
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub Update_Update_ItemCompletedEventHandler(ByVal sender As Object, ByVal e As Update_Update_ItemCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -407,6 +419,9 @@ Namespace UpgradeService
             End Get
         End Property
     End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub All_Update_ItemCompletedEventHandler(ByVal sender As Object, ByVal e As All_Update_ItemCompletedEventArgs)
 
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
@@ -429,6 +444,9 @@ Namespace UpgradeService
         End Property
     End Class
 
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub GetUpdateLengthCompletedEventHandler(ByVal sender As Object, ByVal e As GetUpdateLengthCompletedEventArgs)
+
     <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
      System.Diagnostics.DebuggerStepThroughAttribute(),  _
      System.ComponentModel.DesignerCategoryAttribute("code")>  _
@@ -448,6 +466,30 @@ Namespace UpgradeService
                 ' A Nothing result converts to 0 here, which cannot be told apart from an empty
                 ' file.
                 Return CType(Me.results(0),Integer)
+            End Get
+        End Property
+    End Class
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0")>  _
+    Public Delegate Sub GetUpdateFileCompletedEventHandler(ByVal sender As Object, ByVal e As GetUpdateFileCompletedEventArgs)
+
+    <System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.6.1586.0"),  _
+     System.Diagnostics.DebuggerStepThroughAttribute(),  _
+     System.ComponentModel.DesignerCategoryAttribute("code")>  _
+    Public Class GetUpdateFileCompletedEventArgs
+        Inherits System.ComponentModel.AsyncCompletedEventArgs
+
+        Private results() As Object
+
+        Friend Sub New(ByVal results() As Object, ByVal exception As System.Exception, ByVal cancelled As Boolean, ByVal userState As Object)
+            MyBase.New(exception, cancelled, userState)
+            Me.results = results
+        End Sub
+
+        Public ReadOnly Property Result() As Byte()
+            Get
+                Me.RaiseExceptionIfNecessary
+                Return CType(Me.results(0),Byte())
             End Get
         End Property
     End Class
