@@ -39,6 +39,8 @@ namespace Archive_Importer
         public void Finish()
         {
             this.Visible = false;
+            // Mono's ShowDialog leaves a form that was already shown disabled; a fresh handle lets FINISHED work.
+            DestroyHandle();
             Button1.Visible = true;
             this.ShowDialog();
             this.BringToFront();

@@ -104,31 +104,28 @@ Partial Module SQL
     End Function
 
     ''' <summary>
-    ''' Finds a Touch row by Cuniqueid, or by strField through the Find85 command when the row has
-    ''' no Cuniqueid; a new id is then written into the row for the insert. Blank_Guid when not found.
+    ''' Finds a Touch row by Cuniqueid, or through the Find85 command (by ID or Number) when the row
+    ''' has no Cuniqueid; a new id is then written into the row for the insert. Blank_Guid when not
+    ''' found.
     ''' </summary>
-    Private Function Find_Touch_Row(ByVal dr As DataRow, ByVal cmdFind As SqlCommand, ByVal cmdFind85 As SqlCommand, ByVal strField As String) As Guid
-        If dr("Cuniqueid").trim = "" Then
-            cmdFind85.Parameters(0).Value = dr(strField).trim
-            Find_Touch_Row = Find_Command(cmdFind85)
-            dr("Cuniqueid") = Create_Foxpro_Guid()
-        Else
-            cmdFind.Parameters(0).Value = dr("Cuniqueid").trim
-            Find_Touch_Row = Find_Command(cmdFind)
-        End If
+    Private Function Find_Touch_Row(ByVal dr As DataRow, ByVal cmdFind As SqlCommand, ByVal cmdFind85 As SqlCommand) As Guid
+        Dim cmd As SqlCommand = IIf(dr("Cuniqueid").trim = "", cmdFind85, cmdFind)
+        Set_Touch_Values(cmd, dr)
+        Find_Touch_Row = Find_Command(cmd)
+        If cmd Is cmdFind85 Then dr("Cuniqueid") = Create_Foxpro_Guid()
     End Function
 #End Region
 
 #Region "Tax Import"
     Public Function Import_Touch_Tax(ByVal dr As DataRow) As Boolean
-        Dim TaxIdx As Guid = Find_Touch_Row(dr, cmdTouchTaxFind, cmdTouchTaxFind85, "Number")
+        Dim TaxIdx As Guid = Find_Touch_Row(dr, cmdTouchTaxFind, cmdTouchTaxFind85)
         Dim bFound As Boolean = TaxIdx <> Blank_Guid
         If Not bFound Then TaxIdx = Guid.NewGuid()
         Return Write_Touch_Row(bFound, dr, cmdTouchTaxInsert, cmdTouchTaxUpdate, "Touch Tax", "TaxIdx", TaxIdx)
     End Function
 
     Public Function Import_Touch_VATShift(ByVal dr As DataRow) As Boolean
-        Dim VATShiftIdx As Guid = Find_Touch_Row(dr, cmdTouchVATShiftFind, cmdTouchVATShiftFind85, "Number")
+        Dim VATShiftIdx As Guid = Find_Touch_Row(dr, cmdTouchVATShiftFind, cmdTouchVATShiftFind85)
         Dim bFound As Boolean = VATShiftIdx <> Blank_Guid
         If Not bFound Then VATShiftIdx = Guid.NewGuid()
         Return Write_Touch_Row(bFound, dr, cmdTouchVATShiftInsert, cmdTouchVATShiftUpdate, "Touch VAT Shift", "VATShiftIdx", VATShiftIdx)
@@ -143,7 +140,7 @@ Partial Module SQL
     ''' </summary>
     Public Function Import_Touch_Group(ByVal dr As DataRow) As Boolean
         If dr("ID").trim = "" Then bBlankFound = True : Return False
-        Dim GroupIdx As Guid = Find_Touch_Row(dr, cmdTouchGroupFind, cmdTouchGroupFind85, "ID")
+        Dim GroupIdx As Guid = Find_Touch_Row(dr, cmdTouchGroupFind, cmdTouchGroupFind85)
         cmdBeltarixGroupFind.Parameters("@IdCode").Value = dr("ID").trim
         Dim ProgIdx As Guid = Find_Command(cmdBeltarixGroupFind)
         Dim bFound As Boolean = GroupIdx <> Blank_Guid
@@ -160,7 +157,7 @@ Partial Module SQL
     ''' </summary>
     Public Function Import_Touch_Department(ByVal dr As DataRow) As Boolean
         If dr("ID").trim = "" Then bBlankFound = True : Return False
-        Dim DepartmentIdx As Guid = Find_Touch_Row(dr, cmdTouchDepartmentFind, cmdTouchDepartmentFind85, "ID")
+        Dim DepartmentIdx As Guid = Find_Touch_Row(dr, cmdTouchDepartmentFind, cmdTouchDepartmentFind85)
         cmdTouchDepartmentGroupFind.Parameters("@ID").Value = dr("Group").trim
         Dim GroupIdx As Guid = Find_Command(cmdTouchDepartmentGroupFind)
         If GroupIdx = Blank_Guid Then GroupIdx = Default_Guid
@@ -188,7 +185,7 @@ Partial Module SQL
                 Address(SupplierImport(i)) = Trim(Address(SupplierImport(i)) & " " & dr("Addr" & (i + 1)).trim)
             End If
         Next
-        Dim SupplierIdx As Guid = Find_Touch_Row(dr, cmdTouchSupplierFind, cmdTouchSupplierFind85, "ID")
+        Dim SupplierIdx As Guid = Find_Touch_Row(dr, cmdTouchSupplierFind, cmdTouchSupplierFind85)
         cmdBeltarixSupplierFind.Parameters("@IdCode").Value = dr("ID").trim
         Dim ProgIdx As Guid = Find_Command(cmdBeltarixSupplierFind)
         Dim bFound As Boolean = SupplierIdx <> Blank_Guid
@@ -206,7 +203,7 @@ Partial Module SQL
     ''' </summary>
     Public Function Import_Touch_Unit(ByVal dr As DataRow) As Boolean
         If dr("ID").trim = "" Then bBlankFound = True : Return False
-        Dim UnitIdx As Guid = Find_Touch_Row(dr, cmdTouchUnitFind, cmdTouchUnitFind85, "ID")
+        Dim UnitIdx As Guid = Find_Touch_Row(dr, cmdTouchUnitFind, cmdTouchUnitFind85)
         cmdBeltarixUnitFind.Parameters("@IdCode").Value = dr("ID").trim
         Dim ProgIdx As Guid = Find_Command(cmdBeltarixUnitFind)
         Dim bFound As Boolean = UnitIdx <> Blank_Guid

@@ -35,8 +35,41 @@ Partial Module SQL
     End Function
 
     ''' <summary>
-    ''' Upserts each price level of the item into TOUCH_PriceLevels, matched on the sell id and the
-    ''' level number. Level 1 also becomes the back-office sell price and unit. Returns False at the
+    ''' Upserts one price level of a sell item into TOUCH_PriceLevels, matched on the sell id and
+    ''' the level number. A new level gets CuniqueId, or a new id when that is blank.
+    ''' </summary>
+    Private Function Import_Price_Level(ByVal StockSellIdx As Guid, ByVal Level As Object, ByVal Price As Object, ByVal SellUnitIdx As Guid, ByVal CuniqueId As String) As Boolean
+
+        cmdTouchPriceLevelFind.Parameters("@StockSellIdx").Value = StockSellIdx
+        cmdTouchPriceLevelFind.Parameters("@NPricelvl").Value = Level
+
+        If Identify_Item_Cmd(cmdTouchPriceLevelFind) <= "" Then
+
+            cmdTouchPriceLevelInsert.Parameters("@StockSellidx").Value = StockSellIdx
+            ' The find above reads cuniqueid back, so a blank one would be inserted again on every
+            ' run.
+            If CuniqueId.Trim = "" Then CuniqueId = Create_Foxpro_Guid()
+            cmdTouchPriceLevelInsert.Parameters("@cuniqueid").Value = CuniqueId.Trim
+            cmdTouchPriceLevelInsert.Parameters("@nPriceLvl").Value = Level
+            cmdTouchPriceLevelInsert.Parameters("@nPrice").Value = Price
+            cmdTouchPriceLevelInsert.Parameters("@SellUnitIdx").Value = SellUnitIdx
+
+            Return Execute_Command(cmdTouchPriceLevelInsert, "Insert Touch Price Level")
+
+        End If
+
+        cmdTouchPriceLevelUpdate.Parameters("@StockSellidx").Value = StockSellIdx
+        cmdTouchPriceLevelUpdate.Parameters("@nPriceLvl").Value = Level
+        cmdTouchPriceLevelUpdate.Parameters("@nPrice").Value = Price
+        cmdTouchPriceLevelUpdate.Parameters("@SellUnitIdx").Value = SellUnitIdx
+
+        Return Execute_Command(cmdTouchPriceLevelUpdate, "Update Touch Price Level")
+
+    End Function
+
+    ''' <summary>
+    ''' Imports the item's rows of the pricelevels table (9.0 path). Level 1 also becomes the
+    ''' back-office sell price and unit, which the sell insert leaves at 0. Returns False at the
     ''' first command that fails.
     ''' </summary>
     Public Function Import_Touch_Price_Levels(ByRef dr As OleDb.OleDbDataReader, ByVal StockSellIdx As Guid) As Boolean
@@ -46,35 +79,7 @@ Partial Module SQL
             ' A unit that is blank or not found is stored as Default_Guid, as on the sell insert.
             Dim SellUnitIdx As Guid = Identify_Item_Default(cmdBeltarixIdentifyUnit, row("SELLUNIT").ToString.Trim)
 
-            cmdTouchPriceLevelFind.Parameters("@StockSellIdx").Value = StockSellIdx
-            cmdTouchPriceLevelFind.Parameters("@NPricelvl").Value = row("NPRICELVL")
-
-            If Identify_Item_Cmd(cmdTouchPriceLevelFind) <= "" Then
-
-                cmdTouchPriceLevelInsert.Parameters("@StockSellidx").Value = StockSellIdx
-                ' The find above reads cuniqueid back, so a blank one would be inserted again on
-                ' every run. A level without one gets a new id.
-                If row("CUNIQUEID").ToString.Trim = "" Then
-                    cmdTouchPriceLevelInsert.Parameters("@cuniqueid").Value = Create_Foxpro_Guid()
-                Else
-                    cmdTouchPriceLevelInsert.Parameters("@cuniqueid").Value = row("CUNIQUEID").ToString.Trim
-                End If
-                cmdTouchPriceLevelInsert.Parameters("@nPriceLvl").Value = row("NPRICELVL")
-                cmdTouchPriceLevelInsert.Parameters("@nPrice").Value = row("NPRICE")
-                cmdTouchPriceLevelInsert.Parameters("@SellUnitIdx").Value = SellUnitIdx
-
-                If Not Execute_Command(cmdTouchPriceLevelInsert, "Insert Touch Price Level") Then Return False
-
-            Else
-
-                cmdTouchPriceLevelUpdate.Parameters("@StockSellidx").Value = StockSellIdx
-                cmdTouchPriceLevelUpdate.Parameters("@nPriceLvl").Value = row("NPRICELVL")
-                cmdTouchPriceLevelUpdate.Parameters("@nPrice").Value = row("NPRICE")
-                cmdTouchPriceLevelUpdate.Parameters("@SellUnitIdx").Value = SellUnitIdx
-
-                If Not Execute_Command(cmdTouchPriceLevelUpdate, "Update Touch Price Level") Then Return False
-
-            End If
+            If Not Import_Price_Level(StockSellIdx, row("NPRICELVL"), row("NPRICE"), SellUnitIdx, row("CUNIQUEID").ToString) Then Return False
 
             If row("NPRICELVL") = 1 Then
                 cmdBeltarixSellPrice1Update.Parameters("@price").Value = row("NPRICE")
@@ -90,30 +95,15 @@ Partial Module SQL
     End Function
 
     ''' <summary>
-    ''' Copies levels 1 to 6 of the item from the pricelevels table into the fixed price columns:
-    ''' level 1 to the back-office sell record, levels 2 to 6 to Touch_Sell's qty, price and unit.
-    ''' Other level numbers are left out. Returns False at the first command that fails.
+    ''' The older stock table holds its levels in each row: price1 to price6 with their units in
+    ''' Qtydes1 to Qtydes6. They become levels 1 to 6 in TOUCH_PriceLevels. Returns False at the
+    ''' first command that fails.
     ''' </summary>
     Public Function Import_Touch_Price_Levels_Old(ByRef dr As OleDb.OleDbDataReader, ByVal iSellIdx As Guid) As Boolean
 
-        ' Import_Stock_Old does not load the price levels, so the first item loads them here.
-        If dstouch.Tables("pricelevels") Is Nothing Then Load_StockPriceLevel_Data()
-
-        Dim cmdLevel() As SqlCommand = {Nothing, cmdBeltarixSellPrice1Update, cmdBeltarixSellPrice2Update, cmdBeltarixSellPrice3Update, cmdBeltarixSellPrice4Update, cmdBeltarixSellPrice5Update, cmdBeltarixSellPrice6Update}
-
-        For Each row As DataRow In Find_Touch_Rows("pricelevels", dr.Item("Plu"))
-
-            If row("NPRICELVL") < 1 Or row("NPRICELVL") > 6 Then Continue For
-            Dim cmd As SqlCommand = cmdLevel(row("NPRICELVL"))
-
-            ' Level 1 carries no quantity.
-            If row("NPRICELVL") > 1 Then cmd.Parameters("@qty").Value = row("QTY")
-            cmd.Parameters("@price").Value = row("NPRICE")
-            cmd.Parameters("@unitidx").Value = Identify_Item_Default(cmdBeltarixIdentifyUnit, row("SELLUNIT").ToString.Trim)
-            cmd.Parameters("@stocksellidx").Value = iSellIdx
-
-            If Not Execute_Command(cmd, "Update Beltarix Sell Price") Then Return False
-
+        For iLevel As Integer = 1 To 6
+            Dim SellUnitIdx As Guid = Identify_Item_Default(cmdBeltarixIdentifyUnit, dr.Item("Qtydes" & iLevel).ToString.Trim)
+            If Not Import_Price_Level(iSellIdx, iLevel, dr.Item("price" & iLevel), SellUnitIdx, "") Then Return False
         Next
 
         Return True

@@ -288,7 +288,7 @@ Module Touch
     Public Function Load_Chalkboard(ByVal path As String) As Boolean
         rtftext = ""
         Try
-            rtftext = System.IO.File.ReadAllText(path & "\chalkboard.rtf")
+            rtftext = System.IO.File.ReadAllText(System.IO.Path.Combine(path, "chalkboard.rtf"))
         Catch ex As Exception
             Log.Write_Log_File("Unable to read chalkboard error=" & ex.Message)
         End Try

@@ -11,7 +11,6 @@ namespace System.Data.OleDb
         internal readonly FoxPro.Database Db;
         public OleDbConnection(string connectionString) { Db = new FoxPro.Database(connectionString); }
         public void Open() { Db.Open(); }
-        public void Close() { Db.Close(); }
     }
 
     public class OleDbParameter

@@ -27,9 +27,9 @@ namespace FoxPro
             Match m = Regex.Match(spec.Trim(), @"^[`""]?(\w+)[`""]?\s+([A-Za-z])\s*(?:\(\s*(\d+)\s*(?:,\s*(\d+)\s*)?\))?(?:\s+(?:NOT\s+)?NULL)?$", RegexOptions.IgnoreCase);
             if (!m.Success) throw new FormatException("Bad field: " + spec);
             char t = char.ToUpperInvariant(m.Groups[2].Value[0]);
+            if ("CNFLDTIYBM".IndexOf(t) < 0) throw new FormatException("Bad field type: " + spec);
             int len = "DTYB".IndexOf(t) >= 0 ? 8 : "IM".IndexOf(t) >= 0 ? 4 : t == 'L' ? 1
                 : m.Groups[3].Success ? int.Parse(m.Groups[3].Value) : t == 'C' ? 1 : 10;
-            if ("CNF".IndexOf(t) < 0 && "LDTIYBM".IndexOf(t) < 0) throw new FormatException("Bad field type: " + spec);
             return new Field(m.Groups[1].Value, t, len, m.Groups[4].Success ? int.Parse(m.Groups[4].Value) : 0);
         }
 
