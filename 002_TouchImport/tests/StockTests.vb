@@ -6,6 +6,7 @@
 <Collection("SqlServer")>
 Public Class StockTests
     Inherits CategoryTestBase
+    Implements IDisposable
 
     Private ReadOnly gSup As Guid = Guid.NewGuid, gDept As Guid = Guid.NewGuid, gTax As Guid = Guid.NewGuid
     Private ReadOnly gEach As Guid = Guid.NewGuid, gCase As Guid = Guid.NewGuid
@@ -25,6 +26,12 @@ Public Class StockTests
         fixture.Reset()
         Return fixture
     End Function
+
+    ' The rows made here would change other classes' counts, so a fresh database is left behind.
+    Private Sub Dispose_Fresh() Implements IDisposable.Dispose
+        MyBase.Dispose()
+        db.Reset()
+    End Sub
 
     Private Shared Function Fields(sType As String, sNames As String) As String
         Return String.Join(";", sNames.Split(" "c).Select(Function(s) s & " " & sType))

@@ -490,6 +490,7 @@ sealed class Interp(Server srv, Tds tds)
         else if (u == "INSERT")
         {
             if (!t[1].Is("INTO")) t.Insert(1, Id("INTO"));
+            FillDefaults(t);
             NonQuery(Tr(t, sc, used), sc, used, 0xC3);
         }
         else if (u == "DELETE")
@@ -500,6 +501,30 @@ sealed class Interp(Server srv, Tds tds)
         else if (u == "TRUNCATE") NonQuery("DELETE FROM " + Tr(t.GetRange(2, t.Count - 2), sc, used), sc, used, 0);
         else if (u == "UPDATE") NonQuery(Update(t, sc, used), sc, used, 0xC5);
         else throw new SqlError(102, $"Incorrect syntax near '{t[0].S}'.");
+    }
+
+    // Leniency of the stand-in (real SQL Server refuses it): a positional INSERT with fewer values than the
+    // table has columns fills the first columns when all the others have a DEFAULT. The older Touch_Tender
+    // insert (25 values) then works on the table that the version 9 insert (31 values) needs.
+    void FillDefaults(List<Tok> t)
+    {
+        if (t.Count < 6 || !t[2].Name || !t[3].Is("VALUES") || !t[4].Is("(")) return;
+        int close = 5;
+        for (int d = 1; close < t.Count && (d += t[close].Is("(") ? 1 : t[close].Is(")") ? -1 : 0) > 0; close++) { }
+        int n = Parser.Split(t.GetRange(5, close - 5)).Count;
+        var cols = new List<(string Name, bool Def)>();
+        using (var c = db.CreateCommand())
+        {
+            c.CommandText = "SELECT name, dflt_value IS NOT NULL FROM pragma_table_info($t)";
+            c.Parameters.AddWithValue("$t", Base(t[2].S));
+            using var r = c.ExecuteReader();
+            while (r.Read()) cols.Add((r.GetString(0), r.GetBoolean(1)));
+        }
+        if (n >= cols.Count || cols.Skip(n).Any(c => !c.Def)) return;
+        var list = new List<Tok> { new(K.Op, "(", 0) };
+        foreach (var c in cols.Take(n)) list.AddRange([new(K.QId, c.Name, 0), new(K.Op, ",", 0)]);
+        list[^1] = new(K.Op, ")", 0);
+        t.InsertRange(3, list);
     }
 
     // UPDATE t SET [t.]c = v ... [FROM t INNER JOIN u ON ...] [WHERE ...]: joins become WHERE rowid IN (SELECT ...).
