@@ -135,8 +135,8 @@ Partial Module SQL
 #Region "Group, Department, Supplier and Unit Import"
     ''' <summary>
     ''' Writes Touch_Group and Prog_Group under one GroupIdx. A blank ID skips the row (bBlankFound).
-    ''' A new Touch group takes the key of a back-office group with the same code, so the stock
-    ''' items that point at the Touch group point at the back-office one too.
+    ''' A new Touch group takes the key of a back-office group with the same code, so the two rows
+    ''' stay linked.
     ''' </summary>
     Public Function Import_Touch_Group(ByVal dr As DataRow) As Boolean
         If dr("ID").trim = "" Then bBlankFound = True : Return False

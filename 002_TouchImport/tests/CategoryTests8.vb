@@ -61,18 +61,18 @@ Public Class CategoryTests8
     <Fact>
     Public Sub Tax_Rates_And_VAT_Shifts_Import_Then_Update()
         For Each nRate As Decimal In {20D, 17.5D}
-            Make("vatrates", "NUMBER N(2);DESC C(20);RATE N(6,2);CUNIQUEID C(10)", {1D, "Standard", nRate, "TX1"}, {2D, "Zero", 0D, ""})
+            Make("vatrates", "NUMBER N(2);DESC C(20);RATE N(6,2);CUNIQUEID C(10)", {71D, "Standard", nRate, "TX1"}, {72D, "Zero", 0D, ""})
             Make("taxshiftprofiles", "NUMBER N(2);TITLE C(20);NFROMVAT N(2);NTOVAT N(2);CUNIQUEID C(10)",
-                 {1D, "Take away", 1D, 2D, "VS1"}, {2D, "Eat in " & nRate, 2D, 1D, ""})
+                 {71D, "Take away", 71D, 72D, "VS1"}, {72D, "Eat in " & nRate, 72D, 71D, ""})
             Import_Tax()
         Next
         ' The second run finds the row with a Cuniqueid by it and the one without by Number.
-        Assert.Equal(2, Q("SELECT COUNT(*) FROM Touch_Tax"))
-        Assert.Equal(17.5D, CDec(Q("SELECT Rate FROM Touch_Tax WHERE Number=1")))
-        Assert.Equal("Zero", Q("SELECT Description FROM Touch_Tax WHERE Number=2"))
+        Assert.Equal(2, Q("SELECT COUNT(*) FROM Touch_Tax WHERE Number IN (71, 72)"))
+        Assert.Equal(17.5D, CDec(Q("SELECT Rate FROM Touch_Tax WHERE Number=71")))
+        Assert.Equal("Zero", Q("SELECT Description FROM Touch_Tax WHERE Number=72"))
         Assert.Equal(2, Q("SELECT COUNT(*) FROM Touch_VATShift"))
-        Assert.Equal("Eat in 17.5", Q("SELECT Title FROM Touch_VATShift WHERE Number=2"))
-        Assert.Equal(2, CInt(Q("SELECT Ntovat FROM Touch_VATShift WHERE Cuniqueid='VS1'")))
+        Assert.Equal("Eat in 17.5", Q("SELECT Title FROM Touch_VATShift WHERE Number=72"))
+        Assert.Equal(72, CInt(Q("SELECT Ntovat FROM Touch_VATShift WHERE Cuniqueid='VS1'")))
     End Sub
 
     <Fact>
@@ -83,7 +83,7 @@ Public Class CategoryTests8
             Make("depart", "ID C(10);CUNIQUEID C(10);GROUP C(10);LALO N(8,2);HALO N(8,2);MAXDISC N(6,2);EXPCODE C(10);CTHEME C(10);ISAGEDEPT N(2);IMAINSTAY N(2);" &
                  "LWAVESOFT L;NWSBCOLOUR N(10);NWSFCOLOUR N(10);NSEQUENCE N(4);LWSCOSOL L;NTHBCOLOUR N(10);NTHFCOLOUR N(10);NLABWAREDP N(4);NLOYALTY N(4);LDEFAULT L",
                  {"C8BEER", "CD1", "C8DRINK", 0D, If(bFlag, 50D, 40D)}, {"C8CAKE", "", "C8FOOD"})
-            Make("unitofsale", "ID C(10);PREFIX C(5);RATE N(3);CUNIQUEID C(10);LDFLTSELL L", {"C8PINT", "P", 1D, "CU1", True}, {"C8CASE", "C", If(bFlag, 12D, 6D), ""})
+            Make("unitofsale", "ID C(10);PREFIX C(5);RATE N(3);CUNIQUEID C(10);LDFLTSELL L", {"C8PINT", "P", 1D, "CU1", True}, {"C8CASE", "C", If(bFlag, 24D, 6D), ""})
             Import_Group()
             Import_Department()
             Import_Unit()
@@ -101,7 +101,7 @@ Public Class CategoryTests8
         Assert.Equal(Q("SELECT GroupIdx FROM Touch_Group WHERE ID='C8FOOD'"), Q("SELECT GroupIdx FROM Prog_Department WHERE ID_CODE='C8CAKE'"))
         Assert.Equal(2, Q("SELECT COUNT(*) FROM Touch_Unit WHERE ID LIKE 'C8%'"))
         Assert.Equal(2, Q("SELECT COUNT(*) FROM Prog_Unit WHERE ID_CODE LIKE 'C8%'"))
-        Assert.Equal(12D, CDec(Q("SELECT Quantity FROM Prog_Unit WHERE ID_CODE='C8CASE'")))
+        Assert.Equal(24D, CDec(Q("SELECT Quantity FROM Prog_Unit WHERE ID_CODE='C8CASE'")))
     End Sub
 
     <Fact>
