@@ -17,6 +17,7 @@ case "$1" in
     dotnet stubs/UpgradeService/bin/Debug/net10.0/UpgradeService.dll --folder stubs/UpgradeService/updates & UPG=$!
     trap 'kill $SQL $UPG' EXIT
     sleep 2
-    $X mono 002_TouchImport/src/bin/Debug/net48/TouchImport.exe ;;
+    cd 002_TouchImport/src/bin/Debug/net48   # Settings.cfg is kept in the working folder
+    $X mono TouchImport.exe ;;
   *) echo "usage: $0 archive|touch"; exit 2 ;;
 esac

@@ -470,9 +470,10 @@ Partial Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' Cancelling the engineer dialog unticks Locations again.
+    ''' Cancelling the engineer dialog unticks Locations again. CheckedChanged, because Mono raises
+    ''' CheckStateChanged only for a click, not when SELECT ALL sets Checked.
     ''' </summary>
-    Private Sub chkLocation_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLocation.CheckStateChanged
+    Private Sub chkLocation_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLocation.CheckedChanged
         If chkLocation.Checked = False Then Exit Sub
         Dim engineerForm As New FormEngineer
         Dim response As Windows.Forms.DialogResult = engineerForm.ShowDialog()
