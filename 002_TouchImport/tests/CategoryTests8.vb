@@ -38,14 +38,7 @@ Public MustInherit Class CategoryTestBase
     End Sub
 
     Protected Function Q(sql As String, ParamArray values() As Object) As Object
-        Using c As New SqlConnection(db.ConnectionString)
-            c.Open()
-            Dim cmd As New SqlCommand(sql, c)
-            For i As Integer = 0 To values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(values(i), values(i + 1))
-            Next
-            Return cmd.ExecuteScalar()
-        End Using
+        Return db.Q(sql, values)
     End Function
 End Class
 

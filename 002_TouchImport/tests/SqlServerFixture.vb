@@ -76,6 +76,18 @@ Public Class SqlServerFixture
         End Try
     End Sub
 
+    ''' <summary>The first column of the first row of sql, with @name, value pairs as parameters.</summary>
+    Public Function Q(sql As String, ParamArray values() As Object) As Object
+        Using c As New SqlConnection(ConnectionString)
+            c.Open()
+            Dim cmd As New SqlCommand(sql, c)
+            For i As Integer = 0 To values.Length - 1 Step 2
+                cmd.Parameters.AddWithValue(values(i), values(i + 1))
+            Next
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
     Public Sub Dispose() Implements IDisposable.Dispose
         [Stop]()
     End Sub

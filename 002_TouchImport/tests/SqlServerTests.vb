@@ -9,29 +9,18 @@ Public Class SqlServerTests
         db = fixture
     End Sub
 
-    Private Function Run(sql As String, ParamArray values() As Object) As Object
-        Using c As New SqlConnection(db.ConnectionString)
-            c.Open()
-            Dim cmd As New SqlCommand(sql, c)
-            For i As Integer = 0 To values.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(values(i), values(i + 1))
-            Next
-            Return cmd.ExecuteScalar()
-        End Using
-    End Function
-
     <Fact>
     Public Sub Positional_Insert_Keeps_The_Guid()
         Dim g As Guid = Guid.NewGuid()
         ' cmdBeltarixGroupInsert's text (SQL_Layer.vb)
-        Run("INSERT INTO [Prog_Group] Values(@GroupIdx,@IdCode,@Desc,'','','','','','',0)", "@GroupIdx", g, "@IdCode", "G1", "@Desc", "Drinks")
-        Assert.Equal(g, Run("SELECT GroupIdx FROM prog_group WHERE [ID_CODE]=@Id", "@Id", "g1"))
+        db.Q("INSERT INTO [Prog_Group] Values(@GroupIdx,@IdCode,@Desc,'','','','','','',0)", "@GroupIdx", g, "@IdCode", "G1", "@Desc", "Drinks")
+        Assert.Equal(g, db.Q("SELECT GroupIdx FROM prog_group WHERE [ID_CODE]=@Id", "@Id", "g1"))
     End Sub
 
     <Fact>
     Public Sub Stock_Level_Batch_Adds_Each_Time()
         Dim stock As Guid = Guid.NewGuid(), sell As Guid = Guid.NewGuid(), location As Guid = Guid.NewGuid()
-        Run("INSERT INTO Prog_Stock_Sell (StockSellIdx, StockIdx) VALUES (@s, @k) INSERT INTO Touch_Sell (StockSellIdx, PLU_Number, cuniqueid) VALUES (@s, 1, 'BC7')", "@s", sell, "@k", stock)
+        db.Q("INSERT INTO Prog_Stock_Sell (StockSellIdx, StockIdx) VALUES (@s, @k) INSERT INTO Touch_Sell (StockSellIdx, PLU_Number, cuniqueid) VALUES (@s, 1, 'BC7')", "@s", sell, "@k", stock)
         Using c As New SqlConnection(db.ConnectionString)
             c.Open()
             ' cmdCurrentStockUpdateAdd's batch (SQL.8.vb)
@@ -45,8 +34,8 @@ Public Class SqlServerTests
             cmd.Parameters("@MovementIdx").Value = Guid.NewGuid()
             cmd.ExecuteNonQuery()
         End Using
-        Assert.Equal(10D, CDec(Run("SELECT CurrentStockLevel FROM Status_Current_Stock_By_Location WHERE LocationIdx=@l AND StockIdx=@k", "@l", location, "@k", stock)))
-        Assert.Equal(2, Run("SELECT COUNT(*) FROM Transaction_Movement WHERE StockIdx=@k", "@k", stock))
+        Assert.Equal(10D, CDec(db.Q("SELECT CurrentStockLevel FROM Status_Current_Stock_By_Location WHERE LocationIdx=@l AND StockIdx=@k", "@l", location, "@k", stock)))
+        Assert.Equal(2, db.Q("SELECT COUNT(*) FROM Transaction_Movement WHERE StockIdx=@k", "@k", stock))
     End Sub
 
     <Fact>
@@ -58,8 +47,8 @@ Public Class SqlServerTests
 
     <Fact>
     Public Sub PluFirst_Returns_The_First_Free_Number()
-        Run("INSERT INTO Touch_Sell (StockSellIdx, PLU_Number) VALUES (NEWID(), 9001) INSERT INTO Touch_Sell (StockSellIdx, PLU_Number) VALUES (NEWID(), 9002)")
-        Assert.Equal(9003L, CLng(Run("EXEC sp_TOUCHPluFirst @MinPlu=@MinPlu", "@MinPlu", 9001L)))
+        db.Q("INSERT INTO Touch_Sell (StockSellIdx, PLU_Number) VALUES (NEWID(), 9001) INSERT INTO Touch_Sell (StockSellIdx, PLU_Number) VALUES (NEWID(), 9002)")
+        Assert.Equal(9003L, CLng(db.Q("EXEC sp_TOUCHPluFirst @MinPlu=@MinPlu", "@MinPlu", 9001L)))
     End Sub
 
     <Fact>
