@@ -3,7 +3,7 @@ Imports System.Reflection
 Imports System.Reflection.Emit
 
 ''' <summary>
-''' Builds and starts the upgrade service stand-in (stubs/UpgradeService) on a free port, serving a temp folder.
+''' Starts the upgrade service stand-in (stubs/UpgradeService, built with the tests) on a free port, serving a temp folder.
 ''' </summary>
 Public Class UpgradeServiceFixture
     Implements IDisposable
@@ -23,7 +23,6 @@ Public Class UpgradeServiceFixture
         lFree.Stop()
         Directory.CreateDirectory(Folder)
         Dim sDotnet As String = If(Environment.GetEnvironmentVariable("DOTNET_HOST_PATH"), "dotnet")
-        Process.Start(New ProcessStartInfo(sDotnet, "build -nologo -v q") With {.WorkingDirectory = sStub, .UseShellExecute = False}).WaitForExit()
         pService = Process.Start(New ProcessStartInfo(sDotnet, String.Format("bin/Debug/net10.0/UpgradeService.dll --port {0} --folder ""{1}""", iPort, Folder)) With {.WorkingDirectory = sStub, .UseShellExecute = False, .RedirectStandardOutput = True})
         pService.StandardOutput.ReadLine() ' "... listening on ..."
         Url = "http://127.0.0.1:" & iPort & "/BeltarixUpgradeService.asmx"
