@@ -47,4 +47,19 @@ Public Class ConnectionTests
         Assert.Equal(bar, tills(0)("TillIdx"))
         Assert.False(Load_Tills(db.Server, False, SqlServerFixture.User, "wrong", SqlServerFixture.Database))
     End Sub
+
+    <Fact>
+    Public Sub Database_List_Logs_In_With_The_Typed_User_And_Leaves_Out_System_Databases()
+        Using f As New Form1
+            f.chkTrusted.Checked = False
+            f.comboServers.Text = db.Server
+            f.textUsername.Text = SqlServerFixture.User
+            f.textPassword.Text = SqlServerFixture.Password
+            selectedDatabase = ""
+            GetType(Form1).GetMethod("Refresh_Database_List", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, Nothing)
+            Dim names = f.comboDatabase.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList()
+            Assert.Contains(SqlServerFixture.Database, names)
+            Assert.DoesNotContain("master", names)
+        End Using
+    End Sub
 End Class
