@@ -170,7 +170,6 @@ namespace FoxPro
 
         public object this[int i] { get { return row[i]; } }
         public object this[string name] { get { return row[GetOrdinal(name)]; } }
-        public bool IsDBNull(int i) { return row[i] is DBNull; }
         public void Close() { table.Dispose(); }
         public void Dispose() { Close(); }
     }

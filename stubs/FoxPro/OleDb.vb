@@ -71,10 +71,6 @@ Namespace Global.System.Data.OleDb
             End Get
         End Property
 
-        Public Function IsDBNull(ordinal As Integer) As Boolean
-            Return r.IsDBNull(ordinal)
-        End Function
-
         Public ReadOnly Property FieldCount As Integer
             Get
                 Return r.FieldCount
