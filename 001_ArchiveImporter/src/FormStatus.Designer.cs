@@ -78,7 +78,7 @@ namespace Archive_Importer
 
         #endregion
 
-        protected internal System.Windows.Forms.ListBox ListBox1;
-        protected internal System.Windows.Forms.Button Button1;
+        internal System.Windows.Forms.ListBox ListBox1;
+        internal System.Windows.Forms.Button Button1;
     }
 }

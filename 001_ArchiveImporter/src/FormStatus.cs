@@ -11,10 +11,16 @@ namespace Archive_Importer
         public FormStatus()
         {
             InitializeComponent();
+            Init();
+        }
+        /// <summary>
+        /// Starts the list afresh, as for a new window; TouchImport's Status reuses one window.
+        /// </summary>
+        public void Init()
+        {
             ListBox1.Items.Clear();
             Add_Item("Importing Beltarix Pos");
             Button1.Visible = false;
-
         }
         /// <summary>
         /// Remembers the message so Update_Item can rewrite this line, e.g. "(1) - x.dbf ...." plus

@@ -1,14 +1,8 @@
 ''' <summary>
-''' The status window of the archive importer (Archive_Importer.FormStatus), used here through the
-''' default instance Status. Init does what FormStatus's constructor does, for each run.
+''' The status window of the archive importer (Archive_Importer.FormStatus, which holds Init), used
+''' here through the default instance Status.
 ''' </summary>
 Public Class Status
     Inherits Archive_Importer.FormStatus
-
-    Public Sub Init()
-        ListBox1.Items.Clear()
-        Add_Item("Importing Beltarix Pos")
-        Button1.Visible = False
-    End Sub
 
 End Class
