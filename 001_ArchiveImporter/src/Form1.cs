@@ -118,7 +118,7 @@ namespace Archive_Importer
           FolderBrowserDialog1.SelectedPath = editPath.Text;
           if (FolderBrowserDialog1.ShowDialog() == DialogResult.OK)
           {
-            editPath.Text = FolderBrowserDialog1.SelectedPath;
+            editPath.Text = FolderBrowserDialog1.SelectedPath.Replace('/', '\\');
           }
           Refresh_Available();
         }

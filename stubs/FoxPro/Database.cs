@@ -13,7 +13,7 @@ namespace FoxPro
     {
         const string Name = @"(`[^`]+`|""[^""]+""|[^\s(`""]+)";
         public readonly string Folder;
-        public bool Deleted, Null;
+        public bool Deleted;
         public bool IsOpen;
 
         /// <summary>Takes a provider connection string ("provider=vfpoledb.1;Data Source=folder;...") or a folder.</summary>
@@ -55,7 +55,7 @@ namespace FoxPro
             if (m.Success)
             {
                 bool on = m.Groups[2].Value.ToUpperInvariant() == "ON";
-                if (m.Groups[1].Value.ToUpperInvariant() == "NULL") Null = on; else Deleted = on;
+                if (m.Groups[1].Value.ToUpperInvariant() == "DELETED") Deleted = on;
                 return 0;
             }
             m = Regex.Match(sql, @"^\s*CREATE\s+TABLE\s+" + Name + @"\s*(?:FREE\s*)?\((.*)\)\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);

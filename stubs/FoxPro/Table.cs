@@ -166,12 +166,7 @@ namespace FoxPro
 
         internal byte[] Record(int recno) { return ReadAt(headerLength + (long)recno * recordLength, recordLength); }
 
-        public bool IsDeleted(int recno) { return Record(recno)[0] == '*'; }
-
         public void Delete(int recno) { WriteAt(headerLength + (long)recno * recordLength, new byte[] { (byte)'*' }); }
-
-        /// <summary>The record's values, as the provider returns them (see Field.ClrType); blank dates are DBNull.</summary>
-        public object[] Read(int recno) { return Decode(Record(recno)); }
 
         internal object[] Decode(byte[] r)
         {
