@@ -69,8 +69,8 @@ Partial Module SQL
 
     ''' <summary>
     ''' Imports the item's rows of the pricelevels table (9.0 path). Level 1 also becomes the
-    ''' back-office sell price and unit, which the sell insert leaves at 0. Returns False at the
-    ''' first command that fails.
+    ''' back-office sell price and unit, which the sell insert leaves at 0; levels 2 to 6 fill
+    ''' Touch_Sell's numbered qty, price and unit. Returns False at the first command that fails.
     ''' </summary>
     Public Function Import_Touch_Price_Levels(ByRef dr As OleDb.OleDbDataReader, ByVal StockSellIdx As Guid) As Boolean
 
@@ -81,11 +81,14 @@ Partial Module SQL
 
             If Not Import_Price_Level(StockSellIdx, row("NPRICELVL"), row("NPRICE"), SellUnitIdx, row("CUNIQUEID").ToString) Then Return False
 
-            If row("NPRICELVL") = 1 Then
-                cmdBeltarixSellPrice1Update.Parameters("@price").Value = row("NPRICE")
-                cmdBeltarixSellPrice1Update.Parameters("@unitidx").Value = SellUnitIdx
-                cmdBeltarixSellPrice1Update.Parameters("@stocksellidx").Value = StockSellIdx
-                If Not Execute_Command(cmdBeltarixSellPrice1Update, "Update Beltarix Sell Price") Then Return False
+            If row("NPRICELVL") >= 1 AndAlso row("NPRICELVL") <= 6 Then
+                Dim cmdPrice As SqlCommand = {cmdBeltarixSellPrice1Update, cmdBeltarixSellPrice2Update, cmdBeltarixSellPrice3Update,
+                    cmdBeltarixSellPrice4Update, cmdBeltarixSellPrice5Update, cmdBeltarixSellPrice6Update}(row("NPRICELVL") - 1)
+                If cmdPrice.Parameters.Contains("@qty") Then cmdPrice.Parameters("@qty").Value = row("QTY")
+                cmdPrice.Parameters("@price").Value = row("NPRICE")
+                cmdPrice.Parameters("@unitidx").Value = SellUnitIdx
+                cmdPrice.Parameters("@stocksellidx").Value = StockSellIdx
+                If Not Execute_Command(cmdPrice, "Update Beltarix Sell Price") Then Return False
             End If
 
         Next

@@ -73,7 +73,7 @@ Partial Module SQL
         cmdTouchGroupInsert.Parameters.Add("@Dtlastedit", SqlDbType.DateTime)
 
         '-- Update TOUCH Group SQL command
-        cmdTouchGroupUpdate = New SqlCommand("UPDATE [Touch_Group] Set [ID]=@ID, [Exp_Code]=@ExpCode, [Lnosostk]=@Lnosostk, [Ldefault]=@Ldefault,[Dtlastedit]=@Dtlastedit WHERE [GroupIdx]=@GroupIdx", cnnSql)
+        cmdTouchGroupUpdate = New SqlCommand("UPDATE [Touch_Group] Set [ID]=@ID, [Exp_Code]=@ExpCode, [Lnosostk]=@Lnosostk, [Lnorefund]=@Lnorefund, [Ldefault]=@Ldefault,[Dtlastedit]=@Dtlastedit WHERE [GroupIdx]=@GroupIdx", cnnSql)
         cmdTouchGroupUpdate.Parameters.Add("@ID", SqlDbType.VarChar)
         cmdTouchGroupUpdate.Parameters.Add("@EXPCode", SqlDbType.VarChar)
         cmdTouchGroupUpdate.Parameters.Add("@Lnosostk", SqlDbType.Bit)

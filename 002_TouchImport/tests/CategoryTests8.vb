@@ -72,7 +72,7 @@ Public Class CategoryTests8
     Public Sub Groups_Departments_And_Units_Fill_Both_Tables_Once()
         For Each bFlag As Boolean In {False, True}
             Make("groups", "ID C(10);CUNIQUEID C(10);EXPCODE C(10);LNOSOSTK L;LNOREFUND L;LDEFAULT L;DTLASTEDIT T",
-                 {"C8DRINK", "CG1", "E1", bFlag, False, True, New Date(2024, 5, 1)}, {"C8FOOD", "", "E2", False})
+                 {"C8DRINK", "CG1", "E1", bFlag, bFlag, True, New Date(2024, 5, 1)}, {"C8FOOD", "", "E2", False})
             Make("depart", "ID C(10);CUNIQUEID C(10);GROUP C(10);LALO N(8,2);HALO N(8,2);MAXDISC N(6,2);EXPCODE C(10);CTHEME C(10);ISAGEDEPT N(2);IMAINSTAY N(2);" &
                  "LWAVESOFT L;NWSBCOLOUR N(10);NWSFCOLOUR N(10);NSEQUENCE N(4);LWSCOSOL L;NTHBCOLOUR N(10);NTHFCOLOUR N(10);NLABWAREDP N(4);NLOYALTY N(4);LDEFAULT L",
                  {"C8BEER", "CD1", "C8DRINK", 0D, If(bFlag, 50D, 40D)}, {"C8CAKE", "", "C8FOOD"})
@@ -83,6 +83,7 @@ Public Class CategoryTests8
         Next
         Assert.Equal(2, Q("SELECT COUNT(*) FROM Touch_Group WHERE ID LIKE 'C8%'"))
         Assert.Equal(True, Q("SELECT Lnosostk FROM Touch_Group WHERE ID='C8DRINK'"))
+        Assert.Equal(True, Q("SELECT Lnorefund FROM Touch_Group WHERE ID='C8DRINK'"))
         Dim drinks As Guid = Q("SELECT GroupIdx FROM Touch_Group WHERE ID='C8DRINK'")
         Assert.Equal(2, Q("SELECT COUNT(*) FROM Prog_Group WHERE ID_CODE LIKE 'C8%'"))
         Assert.Equal(drinks, Q("SELECT GroupIdx FROM Prog_Group WHERE ID_CODE='C8DRINK'"))

@@ -82,14 +82,14 @@ Public Class StockTests
         ' A number already in use is skipped: the items get the next free ones.
         Dim plu As New PLUControl(db.ConnectionString)
         plu.Blank_Record(Guid.NewGuid, 1)
-        Make("pricelevels", "PLU C(14);NPRICELVL N(2);NPRICE N(10,2);SELLUNIT C(10);CUNIQUEID C(10)",
-             {"1001", 1D, 2.5D, "EACH", "P1"}, {"1001", 2D, 3D, "EACH", ""}, {"1002", 1D, 1D, "", "P3"})
+        Make("pricelevels", "PLU C(14);NPRICELVL N(2);NPRICE N(10,2);SELLUNIT C(10);CUNIQUEID C(10);QTY N(6,2)",
+             {"1001", 1D, 2.5D, "EACH", "P1"}, {"1001", 2D, 3D, "EACH", "", 2D}, {"1002", 1D, 1D, "", "P3"})
         Make_Stock("Cola", 2.5D, "REF-A")
         Assert.True(Open_Foxpro())
         Assert.True(TouchPriceLevelTableFound)
         Import_Stock()
-        Make("pricelevels", "PLU C(14);NPRICELVL N(2);NPRICE N(10,2);SELLUNIT C(10);CUNIQUEID C(10)",
-             {"1001", 1D, 2.75D, "EACH", "P1"}, {"1001", 2D, 3D, "EACH", ""}, {"1002", 1D, 1D, "", "P3"})
+        Make("pricelevels", "PLU C(14);NPRICELVL N(2);NPRICE N(10,2);SELLUNIT C(10);CUNIQUEID C(10);QTY N(6,2)",
+             {"1001", 1D, 2.75D, "EACH", "P1"}, {"1001", 2D, 3.25D, "EACH", "", 2D}, {"1002", 1D, 1D, "", "P3"})
         Make_Stock("Cola Large", 9D, "REF-A2")
         Import_Stock()
 
@@ -97,6 +97,8 @@ Public Class StockTests
         Assert.Equal(2.75D, CDec(Q("SELECT Sell_Price FROM Prog_Stock WHERE ID_Code='1001'")))
         Assert.Equal(gEach, Q("SELECT SellUnitIdx FROM Prog_Stock_Sell WHERE BARCODE='1001'"))
         Assert.Equal(3, Q("SELECT COUNT(*) FROM Touch_Sell"))
+        Assert.Equal(New Object() {3.25D, 2D, gEach}, New Object() {CDec(Of1001("SELECT price2 FROM Touch_Sell WHERE StockSellIdx=@s")),
+            CDec(Of1001("SELECT qty2 FROM Touch_Sell WHERE StockSellIdx=@s")), Of1001("SELECT unitidx2 FROM Touch_Sell WHERE StockSellIdx=@s")})
         Assert.Equal(2, Of1001("SELECT PLU_Number FROM Touch_Sell WHERE StockSellIdx=@s"))
         Assert.Equal(3, Q("SELECT PLU_Number FROM Touch_Sell t INNER JOIN Prog_Stock_Sell p ON t.StockSellIdx=p.StockSellIdx WHERE p.BARCODE='1002'"))
         Assert.Equal(4L, plu.Get_Next_Plu(1, 10))
