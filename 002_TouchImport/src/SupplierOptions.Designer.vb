@@ -78,7 +78,6 @@ Partial Class SupplierOptions
         Me.UiComboBox2.Name = "UiComboBox2"
         Me.UiComboBox2.Size = New System.Drawing.Size(249, 21)
         Me.UiComboBox2.TabIndex = 3
-        Me.UiComboBox2.Text = "UiComboBox2"
         '
         'Label3
         '
@@ -117,7 +116,6 @@ Partial Class SupplierOptions
         Me.UiComboBox1.Name = "UiComboBox1"
         Me.UiComboBox1.Size = New System.Drawing.Size(249, 21)
         Me.UiComboBox1.TabIndex = 1
-        Me.UiComboBox1.Text = "UiComboBox1"
         '
         'Label1
         '

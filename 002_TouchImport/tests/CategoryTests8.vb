@@ -121,7 +121,14 @@ Public Class CategoryTests8
         Try
             Import_Supplier()
             Assert.Equal("1 High St|Leeds Rd|York||YO1 1AA|", Q(sAddress))
+            ' Supplier Options reopens a field saved without a choice as none, and saves a typed text as -1.
             SupplierImport = {5, 3, 1, -1}
+            Using dlg As New SupplierOptions
+                Assert.Equal(-1, dlg.UiComboBox4.SelectedIndex)
+                dlg.UiComboBox4.Text = "Head Office"
+                GetType(SupplierOptions).GetMethod("butNext_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, Nothing})
+            End Using
+            Assert.Equal({5, 3, 1, -1}, SupplierImport)
             Import_Supplier()
             Assert.Equal("|York||Leeds Rd||1 High St", Q(sAddress))
         Finally

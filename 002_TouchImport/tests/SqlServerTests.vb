@@ -56,6 +56,6 @@ Public Class SqlServerTests
         ' TouchImport's own System.Data.Sql.SqlDataSourceEnumerator (System.Data's has the same name here)
         Dim enumerator As Object = Reflection.Assembly.Load("TouchImport").GetType("System.Data.Sql.SqlDataSourceEnumerator").GetProperty("Instance").GetValue(Nothing)
         Dim servers As DataTable = enumerator.GetDataSources()
-        Assert.Equal(Environment.MachineName, servers.Rows(0)("ServerName"))
+        Assert.Equal("127.0.0.1", servers.Rows(0)("ServerName"))
     End Sub
 End Class

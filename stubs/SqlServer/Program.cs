@@ -1,7 +1,7 @@
 // Stand-in for Microsoft SQL Server (not served here), written for TouchImport's tests and runs.
 // A small TDS server on 127.0.0.1 that keeps each database as a SQLite file in a data folder and runs the
 // T-SQL subset TouchImport sends (see TSql.cs); it also answers SQL Server Browser requests on loopback UDP.
-// Usage: dotnet SqlServer.dll [--port 1433] [--browser-port 1434 (0: off)] [--data DIR] [--name SERVERNAME]
+// Usage: dotnet SqlServer.dll [--port 1433] [--browser-port 1434 (0: off)] [--data DIR] [--name SERVERNAME (127.0.0.1)]
 //        [--login user:password ...] [--create DBNAME [--schema FILE.sql]]
 using System.Net;
 using System.Net.Sockets;
@@ -13,7 +13,7 @@ namespace SqlServerStandIn;
 sealed class Server
 {
     public const string Version = "15.0.2000";
-    public string DataDir = "data", Name = Environment.MachineName;
+    public string DataDir = "data", Name = "127.0.0.1";
     public int Port = 1433;
     public readonly Dictionary<string, string> Logins = new(StringComparer.OrdinalIgnoreCase);
     public static readonly string[] SystemDbs = { "master", "model", "msdb", "tempdb" };
