@@ -176,8 +176,8 @@ namespace Archive_Importer
 
               // Uses the same sibling Data folder as Refresh_Available.
               Filename = editPath.Text;
-              Filename = Filename.Substring(0, Filename.LastIndexOf("\\"));
-              Filename += "\\Data";
+              Filename = Filename.Substring(0, Filename.LastIndexOf("\\") + 1);
+              Filename += "Data";
               if (ProcessAllSales == true)
               {
                   cFoxProIn = new FoxProIn();
@@ -193,7 +193,7 @@ namespace Archive_Importer
                   cFoxProIn.Open_Foxpro(Filename);
 
                   cFormStatus.Add_Item("Importing Sales File .... ");
-                  Import_File_Archive(Filename, "Sales.dbf");
+                  Import_File_Sales(Filename, "Sales.dbf");
                   cFormStatus.Update_Item(" ", "Complete");
               }
 

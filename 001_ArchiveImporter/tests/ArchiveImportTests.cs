@@ -4,6 +4,7 @@ using System.Globalization;
 using System.IO;
 using System.Linq;
 using System.Reflection;
+using System.Windows.Forms;
 using Archive_Importer;
 using FoxPro;
 using Xunit;
@@ -68,6 +69,33 @@ public class ArchiveImportTests : IDisposable
         Assert.Equal(new[] { a[1], a[2] }, Rows(outDir, "1_2_20140301_020000"));
         Assert.Equal(new[] { a[3] }, Rows(outDir, "1_3_20140301_030000"));
         Assert.Equal(new[] { b[0], b[1] }, Rows(outDir, "2_1_20140301_040000"));
+    }
+
+    [Fact]
+    public void Current_Sales_go_through_the_sales_import_which_cuts_PLU_to_14()
+    {
+        string arch = Path.Combine(dir, "Archive"), data = Path.Combine(dir, "Data");
+        Directory.CreateDirectory(arch);
+        Directory.CreateDirectory(data);
+        using (Table t = Table.Create(Path.Combine(data, "Sales"), Specs))
+            t.Append(true, 7m, 1m, At(8), "1234567890123456", 1m);
+        BindingFlags nonPublic = BindingFlags.NonPublic | BindingFlags.Instance;
+        Form1 form = new Form1();
+        form.Show();
+        ((Control)typeof(Form1).GetField("editPath", nonPublic).GetValue(form)).Text = arch.Replace('/', '\\');
+        typeof(Form1).GetMethod("Refresh_Available", nonPublic).Invoke(form, null);
+        ((CheckBox)typeof(Form1).GetField("chkSales", nonPublic).GetValue(form)).Checked = true;
+        // FINISHED, once the status window waits for it
+        Timer finish = new Timer { Interval = 100 };
+        finish.Tick += (s, e) => Application.OpenForms.OfType<FormStatus>().FirstOrDefault(f => f.Modal)?.Close();
+        finish.Start();
+        typeof(Form1).GetMethod("butNext_Click", nonPublic).Invoke(form, new object[] { null, EventArgs.Empty });
+        finish.Dispose();
+        FoxProIn fin = (FoxProIn)typeof(Form1).GetField("cFoxProIn", nonPublic).GetValue(form);
+        form.Dispose();
+        Assert.Equal("12345678901234", fin.dtSales.Rows[0]["PLU"]);
+        string output = Path.Combine(new FoxProOut().sFolder, "7_1_20140301_080000.dbf");
+        if (File.Exists(output)) File.Delete(output);
     }
 
     [Fact]
