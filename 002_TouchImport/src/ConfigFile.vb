@@ -54,9 +54,9 @@ Public Class ConfigFile
             Try
                 xmlConfig.Load(Path)
             Catch ex As Exception
-                ' doesn't exist - create it
+                ' unreadable - start empty, and create it only when it doesn't exist
                 xmlConfig.LoadXml("<" & Base & "></" & Base & ">")
-                xmlConfig.Save(Path)
+                If Not File.Exists(Path) Then xmlConfig.Save(Path)
             End Try
 
             m_bOpen = True
@@ -253,7 +253,7 @@ Public Class ConfigFile
     End Function
 
     Public Function Write_Config_Value(ByRef SectionValue As String, ByVal KeyValue As String, ByVal NewValue As Double) As Boolean
-        Return Write_Config_Value(SectionValue, KeyValue, Format(NewValue, "0.00"))
+        Return Write_Config_Value(SectionValue, KeyValue, NewValue.ToString("0.00", Globalization.CultureInfo.InvariantCulture))
     End Function
 
     Public Function Write_Config_Value(ByRef SectionValue As String, ByVal KeyValue As String, ByVal NewValue As Boolean) As Boolean
@@ -343,6 +343,7 @@ Public Class ConfigFile
 
             Try
                 Append_Node_path(SectionValue, KeyValue, NewValue)
+                Return True
             Catch ex As Exception
                 ' always return a function value
                 Return False
@@ -364,7 +365,7 @@ Public Class ConfigFile
 
             nodeConfig = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
             If Not IsNothing(nodeConfig) Then
-                Return IsNothing(nodeConfig.FirstChild)
+                Return Not (IsNothing(nodeConfig.FirstChild))
             End If
 
         End If

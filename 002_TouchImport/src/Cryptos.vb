@@ -11,7 +11,7 @@ Public Class Cryptos
     End Sub
 
     Public Sub New(ByVal strKey As String)
-        tdesIV = System.Text.Encoding.ASCII.GetBytes(strKey)
+        tdesKey = System.Text.Encoding.ASCII.GetBytes(strKey)
     End Sub
 
     Function Encrypt(ByVal plainText As String) As String

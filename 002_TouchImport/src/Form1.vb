@@ -126,9 +126,11 @@ Partial Public Class Form1
         Dim rsRow As System.Data.DataRow
 
         For Each rsRow In rsMaster.Rows
-            comboServers.Items.Add(rsRow("ServerName"))
+            ' A named instance is listed as Server\Instance, the name SqlClient connects to.
+            Dim strServer As String = rsRow("ServerName") & IIf(rsRow("InstanceName") & "" = "", "", "\" & rsRow("InstanceName"))
+            comboServers.Items.Add(strServer)
             ' The saved server is reselected when it is found in the list.
-            If UCase(selectedServer) = UCase(rsRow("ServerName")) Then comboServers.SelectedIndex = comboServers.Items.Count - 1
+            If UCase(selectedServer) = UCase(strServer) Then comboServers.SelectedIndex = comboServers.Items.Count - 1
         Next
         Me.Cursor = oldcursor
         bLoading = False
@@ -308,6 +310,7 @@ Partial Public Class Form1
             Call Status.Finish()
         Else
             MsgBox("Selected Beltarix Pos folder Is invalid", MsgBoxStyle.Exclamation, "FOXPRO Connection Invalid")
+            Call Close_Log()
             Exit Sub
         End If
 

@@ -20,6 +20,7 @@ Public Class FormEngineer
         If editPassword.Text.Trim.ToLower = GenerateDailyPassword().ToLower Then
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
+            Exit Sub
         End If
         lblError.Visible = True
         editPassword.Text = ""
@@ -32,6 +33,7 @@ Public Class FormEngineer
             If editPassword.Text.Trim.ToLower = GenerateDailyPassword().ToLower Then
                 Me.DialogResult = System.Windows.Forms.DialogResult.OK
                 Me.Close()
+                Exit Sub
             End If
             lblError.Visible = True
             editPassword.Text = ""

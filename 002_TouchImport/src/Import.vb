@@ -410,6 +410,7 @@ Module Import
             Status.Update_Item("....", intCount.ToString)
             If (Import_Touch_Stock_90(myDR) = False) Then
                 Status.Update_Item("....", "Failed at " & intCount.ToString)
+                myDR.Close()
                 Exit Sub
             End If
             intCount = intCount + 1
@@ -452,6 +453,7 @@ Module Import
             Status.Update_Item("....", intCount.ToString)
             If (Import_Touch_Stock(myDR) = False) Then
                 Status.Update_Item("....", "Failed at " & intCount.ToString)
+                myDR.Close()
                 Exit Sub
             End If
             intCount = intCount + 1

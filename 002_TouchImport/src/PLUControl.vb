@@ -159,8 +159,8 @@ Public Class PLUControl
 
     End Function
     ''' <summary>
-    ''' Inserts one TOUCH_SELL row with default values for StockSellIdx and PluNumber. There is no
-    ''' Try here, so a database error reaches the caller.
+    ''' Inserts one TOUCH_SELL row with default values for StockSellIdx and PluNumber. A database
+    ''' error reaches the caller.
     ''' </summary>
     Public Sub Blank_Record(ByVal StockSellIdx As Guid, ByVal PluNumber As Int64)
 
@@ -172,7 +172,7 @@ Public Class PLUControl
             ' The VALUES list pairs with the column list by position, and each placeholder is
             ' matched to a parameter by name. Adding a column needs an entry in both lists and a
             ' matching AddWithValue.
-            Dim sQuery As String = "INSERT INTO [dbo].[TOUCH_SELL] ([StockSellIdx], [PLU_Number], [qty2],[price2],[qty3],[price3],[qty4],[price4],[qty5],[price5],[qty6],[price6],[stock],[caseqty],[min],[max],[Stop],[mixmatch],[pshift1],[pshift2],[pshift3],[pshift4],[pshift5],[pshift6],[followon],[bonus],[kitchen],[opalert],[prnalert],[comment1],[comment2],[comment3],[location],[condiment1],[condiment2],[condiment3],[unitidx2],[unitidx3],[unitidx4],[unitidx5],[unitidx6],[lastsold],[lastrece],[lastorder],[serialmin],[serialmax],[opcomment],[question1],[question2],[question3],[comprece],[opening],[stockin],[stockout],[avgcost],[lasttake],[maxdisc],[loypoints],[compstock],[postsale],[takeout],[nonstock],[custpts],[photo],[remtext1],[remtext2],[loyex],[redonrem],[shelf_lab],[prod_lab],[sales_qty],[casecost],[saleslabel],[labelprn],[cwmgroup],[cwmplu],[nuovqty],[cuovlabel],[nweight],[lweighable],[cgroupid],[cuniqueid],[nonorder],[lghost],[nghostsell],[nghostmsel],[cmasterplu],[lmodifier],[cdefloc],[letopup],[lrecipe],[lonfly],[luncexport],[ltracking],[ndcstubs],[lrepair],[nrepmargin],[ldcmeasure],[nwsfcolour],[nwsbcolour],[lwsexclude],[lsageexcl],[nwsseq],[lusepict],[lnontax],[ltrainee],[lnoreturn],[lwsconsol],[lascondi],[lusedmm],[ctheme],[nrcpremote],[mrcpinst],[lrcpdispla],[lrcpdtrain],[nthfcolour],[lvoucher],[lvchaccnt],[lvchticket],[lvchserial],[lfreqplu],[ifrequency],[ldelivery],[ilabwareid],[lpackage],[nthbcolour],[linsurance],[nonorderu],[leodprint]) VALUES(@StockSellIdx, @PLUNumber, @qty2,@price3,@qty3,@price3,@qty4,@price4,@qty5,@price5,@qty6,@price6,@stock,@caseqty,@min,@max,@Stop,@mixmatch,@pshift1,@pshift2,@pshift3,@pshift4,@pshift5,@pshift6,@followon,@bonus,@kitchen,@opalert,@prnalert,@comment1,@comment2,@comment3,@location,@condiment1,@condiment2,@condiment3,@unitidx2,@unitidx3,@unitidx4,@unitidx5,@unitidx6,@lastsold,@lastrece,@lastorder,@serialmin,@serialmax,@opcomment,@question1,@question2,@question3,@comprece,@opening,@stockin,@stockout,@avgcost,@lasttake,@maxdisc,@loypoints,@compstock,@postsale,@takeout,@nonstock,@custpts,@photo,@remtext1,@remtext2,@loyex,@redonrem,@shelf_lab,@prod_lab,@sales_qty,@casecost,@saleslabel,@labelprn,@cwmgroup,@cwmplu,@nuovqty,@cuovlabel,@nweight,@lweighable,@cgroupid,@cuniqueid,@nonorder,@lghost,@nghostsell,@nghostmsel,@cmasterplu,@lmodifier,@cdefloc,@letopup,@lrecipe,@lonfly,@luncexport,@ltracking,@ndcstubs,@lrepair,@nrepmargin,@ldcmeasure,@nwsfcolour,@nwsbcolour,@lwsexclude,@lsageexcl,@nwsseq,@lusepict,@lnontax,@ltrainee,@lnoreturn,@lwsconsol,@lascondi,@lusedmm,@ctheme,@nrcpremote,@mrcpinst,@lrcpdispla,@lrcpdtrain,@nthfcolour,@lvoucher,@lvchaccnt,@lvchticket,@lvchserial,@lfreqplu,@ifrequency,@ldelivery,@ilabwareid,@lpackage,@nthbcolour,@linsurance,@nonorderu,@leodprint) "
+            Dim sQuery As String = "INSERT INTO [dbo].[TOUCH_SELL] ([StockSellIdx], [PLU_Number], [qty2],[price2],[qty3],[price3],[qty4],[price4],[qty5],[price5],[qty6],[price6],[stock],[caseqty],[min],[max],[Stop],[mixmatch],[pshift1],[pshift2],[pshift3],[pshift4],[pshift5],[pshift6],[followon],[bonus],[kitchen],[opalert],[prnalert],[comment1],[comment2],[comment3],[location],[condiment1],[condiment2],[condiment3],[unitidx2],[unitidx3],[unitidx4],[unitidx5],[unitidx6],[lastsold],[lastrece],[lastorder],[serialmin],[serialmax],[opcomment],[question1],[question2],[question3],[comprece],[opening],[stockin],[stockout],[avgcost],[lasttake],[maxdisc],[loypoints],[compstock],[postsale],[takeout],[nonstock],[custpts],[photo],[remtext1],[remtext2],[loyex],[redonrem],[shelf_lab],[prod_lab],[sales_qty],[casecost],[saleslabel],[labelprn],[cwmgroup],[cwmplu],[nuovqty],[cuovlabel],[nweight],[lweighable],[cgroupid],[cuniqueid],[nonorder],[lghost],[nghostsell],[nghostmsel],[cmasterplu],[lmodifier],[cdefloc],[letopup],[lrecipe],[lonfly],[luncexport],[ltracking],[ndcstubs],[lrepair],[nrepmargin],[ldcmeasure],[nwsfcolour],[nwsbcolour],[lwsexclude],[lsageexcl],[nwsseq],[lusepict],[lnontax],[ltrainee],[lnoreturn],[lwsconsol],[lascondi],[lusedmm],[ctheme],[nrcpremote],[mrcpinst],[lrcpdispla],[lrcpdtrain],[nthfcolour],[lvoucher],[lvchaccnt],[lvchticket],[lvchserial],[lfreqplu],[ifrequency],[ldelivery],[ilabwareid],[lpackage],[nthbcolour],[linsurance],[nonorderu],[leodprint]) VALUES(@StockSellIdx, @PLUNumber, @qty2,@price2,@qty3,@price3,@qty4,@price4,@qty5,@price5,@qty6,@price6,@stock,@caseqty,@min,@max,@Stop,@mixmatch,@pshift1,@pshift2,@pshift3,@pshift4,@pshift5,@pshift6,@followon,@bonus,@kitchen,@opalert,@prnalert,@comment1,@comment2,@comment3,@location,@condiment1,@condiment2,@condiment3,@unitidx2,@unitidx3,@unitidx4,@unitidx5,@unitidx6,@lastsold,@lastrece,@lastorder,@serialmin,@serialmax,@opcomment,@question1,@question2,@question3,@comprece,@opening,@stockin,@stockout,@avgcost,@lasttake,@maxdisc,@loypoints,@compstock,@postsale,@takeout,@nonstock,@custpts,@photo,@remtext1,@remtext2,@loyex,@redonrem,@shelf_lab,@prod_lab,@sales_qty,@casecost,@saleslabel,@labelprn,@cwmgroup,@cwmplu,@nuovqty,@cuovlabel,@nweight,@lweighable,@cgroupid,@cuniqueid,@nonorder,@lghost,@nghostsell,@nghostmsel,@cmasterplu,@lmodifier,@cdefloc,@letopup,@lrecipe,@lonfly,@luncexport,@ltracking,@ndcstubs,@lrepair,@nrepmargin,@ldcmeasure,@nwsfcolour,@nwsbcolour,@lwsexclude,@lsageexcl,@nwsseq,@lusepict,@lnontax,@ltrainee,@lnoreturn,@lwsconsol,@lascondi,@lusedmm,@ctheme,@nrcpremote,@mrcpinst,@lrcpdispla,@lrcpdtrain,@nthfcolour,@lvoucher,@lvchaccnt,@lvchticket,@lvchserial,@lfreqplu,@ifrequency,@ldelivery,@ilabwareid,@lpackage,@nthbcolour,@linsurance,@nonorderu,@leodprint) "
 
 
             cmdQuery = New SqlCommand(sQuery, m_Connection)
@@ -315,10 +315,13 @@ Public Class PLUControl
             cmdQuery.Parameters.AddWithValue("@nonorderu", 0)
             cmdQuery.Parameters.AddWithValue("@leodprint", False)
 
-            ' The connection is closed only after this call succeeds.
-            cmdQuery.ExecuteNonQuery()
-
-            m_Connection.Close()
+            ' The connection is closed whether or not this call succeeds; an error still reaches
+            ' the caller.
+            Try
+                cmdQuery.ExecuteNonQuery()
+            Finally
+                m_Connection.Close()
+            End Try
 
         End If
 
@@ -329,7 +332,7 @@ Public Class PLUControl
     ''' </summary>
     Public Function Is_Plu_Free(ByVal lPlu As Int64) As Boolean
 
-        Is_Plu_Free = True
+        Is_Plu_Free = False
 
         If Not m_Connection.State = ConnectionState.Open Then
 
@@ -339,6 +342,7 @@ Public Class PLUControl
             Try
 
                 m_Connection.Open()
+                Is_Plu_Free = True
 
                 Using reader As SqlDataReader = cmdQuery.ExecuteReader()
 
@@ -375,7 +379,7 @@ Public Class PLUControl
 
     End Function
     ''' <summary>
-    ''' Sets PLU_Number on the row matching StockSellIdx. Any error is caught and dropped.
+    ''' Sets PLU_Number on the row matching StockSellIdx. Any error reaches the caller.
     ''' </summary>
     Public Sub Renunber_Plu(ByVal StockSellIdx As Guid, ByVal lPlu As Int64)
 
@@ -394,6 +398,7 @@ Public Class PLUControl
 
             Catch ex As Exception
 
+                Throw
 
             Finally
 

@@ -258,7 +258,7 @@ Partial Module SQL
             cmdTouchSellUpdate.Parameters("pshift4").Value = iShift4
             cmdTouchSellUpdate.Parameters("pshift5").Value = iShift5
             cmdTouchSellUpdate.Parameters("pshift6").Value = iShift6
-            cmdTouchSellUpdate.Parameters("followon").Value = dr.Item("followon")
+            cmdTouchSellUpdate.Parameters("followon").Value = dr.Item("followon").trim
             cmdTouchSellUpdate.Parameters("bonus").Value = dr.Item("bonus")
             cmdTouchSellUpdate.Parameters("kitchen").Value = dr.Item("kitchen")
             cmdTouchSellUpdate.Parameters("opalert").Value = dr.Item("opalert")

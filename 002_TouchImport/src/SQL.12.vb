@@ -247,7 +247,7 @@ Partial Module SQL
             cmdTouchSellUpdate90.Parameters("pshift4").Value = pshift4
             cmdTouchSellUpdate90.Parameters("pshift5").Value = pshift5
             cmdTouchSellUpdate90.Parameters("pshift6").Value = pshift6
-            cmdTouchSellUpdate90.Parameters("followon").Value = dr("followon")
+            cmdTouchSellUpdate90.Parameters("followon").Value = dr("followon").trim
             cmdTouchSellUpdate90.Parameters("bonus").Value = dr("bonus")
             cmdTouchSellUpdate90.Parameters("kitchen").Value = dr("kitchen")
             cmdTouchSellUpdate90.Parameters("opalert").Value = dr("opalert")

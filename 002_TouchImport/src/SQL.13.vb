@@ -32,7 +32,7 @@ Partial Module SQL
         ' the row to the insert branch. Option Compare Text governs this string comparison.
         If Identify_Item_Cmd(cmdTouchCustomerFind) > "" Then
             ''UPDATE RECORD
-            cmdTouchCustomerUpdate.Parameters("@id").Value = dr("id")
+            cmdTouchCustomerUpdate.Parameters("@id").Value = dr("id").trim
             ' The find, update and insert commands are shared and reused for every row. Each
             ' parameter keeps the last value assigned to it, so a parameter not set here would
             ' carry over the previous customer's value.

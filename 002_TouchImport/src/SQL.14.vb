@@ -105,7 +105,7 @@ Partial Module SQL
     Public Function Import_Touch_Postsale(ByVal dr As DataRow) As Boolean
 
         ' The comment text itself is the lookup key, because no id is taken from the source row.
-        cmdTouchPostSaleFind.Parameters("@Comment").Value = dr("Comment")
+        cmdTouchPostSaleFind.Parameters("@Comment").Value = dr("Comment").trim
 
         If Identify_Item_Cmd(cmdTouchPostSaleFind) <= "" Then
 

@@ -21,6 +21,11 @@ Public Class ConnectionTests
         Load_Sql_Settings()
         Assert.Equal({db.Server, "False", "sa", "Touch#2026", "TouchImport"}, {selectedServer, selectedTrusted.ToString, selectedUsername, selectedpassword, selectedDatabase})
         Assert.DoesNotContain("Touch#2026", File.ReadAllText("Settings.cfg"))
+        ' A file that cannot be read is left as it is, not replaced by an empty one.
+        File.WriteAllText("Settings.cfg", "<Settings><Sql>")
+        Load_Sql_Settings()
+        Assert.Equal("<Settings><Sql>", File.ReadAllText("Settings.cfg"))
+        File.Delete("Settings.cfg")
     End Sub
 
     <Fact>
