@@ -1,6 +1,5 @@
 using System;
 using System.Windows.Forms;
-using System.Data.OleDb;
 
 namespace Archive_Importer
 {
@@ -37,34 +36,34 @@ namespace Archive_Importer
             this.UiGroupBox1 = new Janus.Windows.EditControls.UIGroupBox();
             this.chkSales = new Janus.Windows.EditControls.UICheckBox();
             this.VisualStyleManager1 = new Janus.Windows.Common.VisualStyleManager(this.components);
-            this.Label7 = new System.Windows.Forms.Label();
-            this.UiGroupBox3 = new Janus.Windows.EditControls.UIGroupBox();
+            this.lblVersion = new System.Windows.Forms.Label();
+            this.groupArchives = new Janus.Windows.EditControls.UIGroupBox();
             this.butNone = new Janus.Windows.EditControls.UIButton();
             this.butAll = new Janus.Windows.EditControls.UIButton();
             this.label8 = new System.Windows.Forms.Label();
             this.listArchives = new System.Windows.Forms.CheckedListBox();
             this.chkAllSales = new Janus.Windows.EditControls.UICheckBox();
             this.editPath = new Janus.Windows.GridEX.EditControls.EditBox();
-            this.UiButton1 = new Janus.Windows.EditControls.UIButton();
+            this.butExit = new Janus.Windows.EditControls.UIButton();
             this.Label1 = new System.Windows.Forms.Label();
             this.butNext = new Janus.Windows.EditControls.UIButton();
             this.butBrowse = new Janus.Windows.EditControls.UIButton();
             this.FolderBrowserDialog1 = new System.Windows.Forms.FolderBrowserDialog();
             ((System.ComponentModel.ISupportInitialize)(this.UiGroupBox1)).BeginInit();
             this.UiGroupBox1.SuspendLayout();
-            ((System.ComponentModel.ISupportInitialize)(this.UiGroupBox3)).BeginInit();
-            this.UiGroupBox3.SuspendLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.groupArchives)).BeginInit();
+            this.groupArchives.SuspendLayout();
             this.SuspendLayout();
             // 
             // UiGroupBox1
             // 
             this.UiGroupBox1.BackgroundStyle = Janus.Windows.EditControls.BackgroundStyle.Matte;
             this.UiGroupBox1.Controls.Add(this.chkSales);
-            this.UiGroupBox1.Controls.Add(this.Label7);
-            this.UiGroupBox1.Controls.Add(this.UiGroupBox3);
+            this.UiGroupBox1.Controls.Add(this.lblVersion);
+            this.UiGroupBox1.Controls.Add(this.groupArchives);
             this.UiGroupBox1.Controls.Add(this.chkAllSales);
             this.UiGroupBox1.Controls.Add(this.editPath);
-            this.UiGroupBox1.Controls.Add(this.UiButton1);
+            this.UiGroupBox1.Controls.Add(this.butExit);
             this.UiGroupBox1.Controls.Add(this.Label1);
             this.UiGroupBox1.Controls.Add(this.butNext);
             this.UiGroupBox1.Controls.Add(this.butBrowse);
@@ -96,28 +95,28 @@ namespace Archive_Importer
             janusColorScheme1.VisualStyle = Janus.Windows.Common.VisualStyle.Office2007;
             this.VisualStyleManager1.ColorSchemes.Add(janusColorScheme1);
             // 
-            // Label7
+            // lblVersion
             // 
-            this.Label7.BackColor = System.Drawing.Color.Transparent;
-            this.Label7.Location = new System.Drawing.Point(1, 360);
-            this.Label7.Name = "Label7";
-            this.Label7.Size = new System.Drawing.Size(419, 16);
-            this.Label7.TabIndex = 7;
-            this.Label7.TextAlign = System.Drawing.ContentAlignment.TopCenter;
+            this.lblVersion.BackColor = System.Drawing.Color.Transparent;
+            this.lblVersion.Location = new System.Drawing.Point(1, 360);
+            this.lblVersion.Name = "lblVersion";
+            this.lblVersion.Size = new System.Drawing.Size(419, 16);
+            this.lblVersion.TabIndex = 7;
+            this.lblVersion.TextAlign = System.Drawing.ContentAlignment.TopCenter;
             // 
-            // UiGroupBox3
+            // groupArchives
             // 
-            this.UiGroupBox3.BackColor = System.Drawing.Color.Transparent;
-            this.UiGroupBox3.Controls.Add(this.butNone);
-            this.UiGroupBox3.Controls.Add(this.butAll);
-            this.UiGroupBox3.Controls.Add(this.label8);
-            this.UiGroupBox3.Controls.Add(this.listArchives);
-            this.UiGroupBox3.Location = new System.Drawing.Point(3, 52);
-            this.UiGroupBox3.Name = "UiGroupBox3";
-            this.UiGroupBox3.Size = new System.Drawing.Size(416, 234);
-            this.UiGroupBox3.TabIndex = 4;
-            this.UiGroupBox3.Text = "Available Archives";
-            this.UiGroupBox3.VisualStyleManager = this.VisualStyleManager1;
+            this.groupArchives.BackColor = System.Drawing.Color.Transparent;
+            this.groupArchives.Controls.Add(this.butNone);
+            this.groupArchives.Controls.Add(this.butAll);
+            this.groupArchives.Controls.Add(this.label8);
+            this.groupArchives.Controls.Add(this.listArchives);
+            this.groupArchives.Location = new System.Drawing.Point(3, 52);
+            this.groupArchives.Name = "groupArchives";
+            this.groupArchives.Size = new System.Drawing.Size(416, 234);
+            this.groupArchives.TabIndex = 4;
+            this.groupArchives.Text = "Available Archives";
+            this.groupArchives.VisualStyleManager = this.VisualStyleManager1;
             // 
             // butNone
             // 
@@ -182,17 +181,17 @@ namespace Archive_Importer
             this.editPath.VisualStyleManager = this.VisualStyleManager1;
             this.editPath.Validating += new System.ComponentModel.CancelEventHandler(this.editPath_Validating);
             // 
-            // UiButton1
+            // butExit
             // 
-            this.UiButton1.ImageIndex = 2;
-            this.UiButton1.ImageSize = new System.Drawing.Size(32, 32);
-            this.UiButton1.Location = new System.Drawing.Point(319, 315);
-            this.UiButton1.Name = "UiButton1";
-            this.UiButton1.Size = new System.Drawing.Size(99, 42);
-            this.UiButton1.TabIndex = 6;
-            this.UiButton1.Text = "EXIT";
-            this.UiButton1.VisualStyleManager = this.VisualStyleManager1;
-            this.UiButton1.Click += new System.EventHandler(this.UiButton1_Click);
+            this.butExit.ImageIndex = 2;
+            this.butExit.ImageSize = new System.Drawing.Size(32, 32);
+            this.butExit.Location = new System.Drawing.Point(319, 315);
+            this.butExit.Name = "butExit";
+            this.butExit.Size = new System.Drawing.Size(99, 42);
+            this.butExit.TabIndex = 6;
+            this.butExit.Text = "EXIT";
+            this.butExit.VisualStyleManager = this.VisualStyleManager1;
+            this.butExit.Click += new System.EventHandler(this.butExit_Click);
             // 
             // Label1
             // 
@@ -247,9 +246,9 @@ namespace Archive_Importer
             ((System.ComponentModel.ISupportInitialize)(this.UiGroupBox1)).EndInit();
             this.UiGroupBox1.ResumeLayout(false);
             this.UiGroupBox1.PerformLayout();
-            ((System.ComponentModel.ISupportInitialize)(this.UiGroupBox3)).EndInit();
-            this.UiGroupBox3.ResumeLayout(false);
-            this.UiGroupBox3.PerformLayout();
+            ((System.ComponentModel.ISupportInitialize)(this.groupArchives)).EndInit();
+            this.groupArchives.ResumeLayout(false);
+            this.groupArchives.PerformLayout();
             this.ResumeLayout(false);
 
         }
@@ -257,10 +256,10 @@ namespace Archive_Importer
         #endregion
 
         internal Janus.Windows.EditControls.UIGroupBox UiGroupBox1;
-        internal System.Windows.Forms.Label Label7;
-        internal Janus.Windows.EditControls.UIGroupBox UiGroupBox3;
+        internal System.Windows.Forms.Label lblVersion;
+        internal Janus.Windows.EditControls.UIGroupBox groupArchives;
         internal Janus.Windows.GridEX.EditControls.EditBox editPath;
-        internal Janus.Windows.EditControls.UIButton UiButton1;
+        internal Janus.Windows.EditControls.UIButton butExit;
         internal System.Windows.Forms.Label Label1;
         internal Janus.Windows.EditControls.UIButton butNext;
         internal Janus.Windows.EditControls.UIButton butBrowse;

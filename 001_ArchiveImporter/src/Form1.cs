@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 using System.Data;
-using System.Data.OleDb;
 using System.IO;
 
 namespace Archive_Importer
@@ -22,7 +21,7 @@ namespace Archive_Importer
             // Filled now so the archive list and the two check boxes match the default folder when
             // the form first shows.
             Refresh_Available();
-            this.Text = String.Format("Beltarix Pos Archive Import");
+            this.Text = "Beltarix Pos Archive Import";
             System.Reflection.Assembly asm = System.Reflection.Assembly.GetExecutingAssembly();
             System.Reflection.AssemblyName assemblyName = asm.GetName();
             // Get the Version property of the AssemblyName object.
@@ -32,13 +31,13 @@ namespace Archive_Importer
             V3 = assemblyName.Version.Build.ToString().Substring(0,1);
             V4 = assemblyName.Version.Revision.ToString().Substring(0,1);
             
-                Label7.Text = "Version " + V1 + "." + V2 + "." + V3 + "." + V4 + "  (C) ObriMex 2012-2014";
+                lblVersion.Text = "Version " + V1 + "." + V2 + "." + V3 + "." + V4 + "  (C) ObriMex 2012-2014";
         }
 
         private void Update_Controls()
         {
           butNext.Enabled = false;
-          UiGroupBox3.Visible = false;
+          groupArchives.Visible = false;
           if(editPath.Text != "")
           {
             if(Directory.Exists(editPath.Text))
@@ -57,9 +56,9 @@ namespace Archive_Importer
           {
               DirectoryInfo di = new DirectoryInfo(editPath.Text);
               FileInfo[] fiArray = di.GetFiles("*.dbf");
-              foreach (FileInfo riFile in fiArray)
+              foreach (FileInfo fiFile in fiArray)
               {
-                  Data = riFile.Name.ToString();
+                  Data = fiFile.Name;
                   listArchives.Items.Add(Data, false);
               }
           }
@@ -123,7 +122,7 @@ namespace Archive_Importer
           Refresh_Available();
         }
 
-        private void UiButton1_Click(object sender, EventArgs e)
+        private void butExit_Click(object sender, EventArgs e)
         {
           Close();
         }
@@ -135,11 +134,11 @@ namespace Archive_Importer
           int iCount = listArchives.CheckedItems.Count;
           // Checked alone decides whether anything was selected; whether a box is actually
           // imported also depends on Visible below.
-          if ((chkAllSales.Checked == true)) iCount++;
-          if ((chkSales.Checked == true)) iCount++;
+          if (chkAllSales.Checked == true) iCount++;
+          if (chkSales.Checked == true) iCount++;
           if (iCount == 0)
           {
-              DialogResult actual = MessageBox.Show("You have NOT selected and sales files to import.", "Invalid Operation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+              MessageBox.Show("You have NOT selected and sales files to import.", "Invalid Operation", MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
           }
           else
           {
@@ -216,8 +215,8 @@ namespace Archive_Importer
         private void Import_File_Archive(string path, string filename)
         {
             bool First = false;
-            decimal sBranch = 0;
-            decimal sTerminal = 0;
+            decimal dBranch = 0;
+            decimal dTerminal = 0;
             DateTime DTFinal = DateTime.Now;
             cFoxProIn.Load_File(path + "\\" + filename);
             for (int ii = 0; ii < cFoxProIn.dtSales.Rows.Count; ii++)
@@ -227,8 +226,8 @@ namespace Archive_Importer
                     if (First == false)
                     {
                         cFoxProOut.Start_New_File();
-                        sBranch = (decimal)cFoxProIn.dtSales.Rows[ii]["Branch"];
-                        sTerminal = (decimal)cFoxProIn.dtSales.Rows[ii]["Terminal"];
+                        dBranch = (decimal)cFoxProIn.dtSales.Rows[ii]["Branch"];
+                        dTerminal = (decimal)cFoxProIn.dtSales.Rows[ii]["Terminal"];
                         DTFinal = (DateTime)cFoxProIn.dtSales.Rows[ii]["DTFinal"];
                         First = true;
                     }
@@ -240,11 +239,11 @@ namespace Archive_Importer
                     {
                         // The previous batch must be flushed before its key values are overwritten
                         // below. The int casts drop any fraction, so 3.7 becomes 3.
-                        cFoxProOut.Write_New_File((int)sBranch, (int)sTerminal, DTFinal);
+                        cFoxProOut.Write_New_File((int)dBranch, (int)dTerminal, DTFinal);
                     }
                     cFoxProOut.Start_New_File();
-                    sBranch = (decimal)cFoxProIn.dtSales.Rows[ii]["Branch"];
-                    sTerminal = (decimal)cFoxProIn.dtSales.Rows[ii]["Terminal"];
+                    dBranch = (decimal)cFoxProIn.dtSales.Rows[ii]["Branch"];
+                    dTerminal = (decimal)cFoxProIn.dtSales.Rows[ii]["Terminal"];
                     DTFinal = (DateTime)cFoxProIn.dtSales.Rows[ii]["DTFinal"];
                     cFoxProOut.Append_Row_Archive((DataSet1.salesRow)cFoxProIn.dtSales.Rows[ii]);
                     First = true;
@@ -255,15 +254,15 @@ namespace Archive_Importer
             // The last batch has no following First row, so it is written here.
             if (First == true)
             {
-                cFoxProOut.Write_New_File((int)sBranch, (int)sTerminal, DTFinal);
+                cFoxProOut.Write_New_File((int)dBranch, (int)dTerminal, DTFinal);
             }
         }
 
         private void Import_File_Sales(string path, string filename)
         {
             bool First = false;
-            decimal sBranch = 0;
-            decimal sTerminal = 0;
+            decimal dBranch = 0;
+            decimal dTerminal = 0;
             DateTime DTFinal = DateTime.Now;
             cFoxProIn.Load_File(path + "\\" + filename);
             for (int ii = 0; ii < cFoxProIn.dtSales.Rows.Count; ii++)
@@ -275,8 +274,8 @@ namespace Archive_Importer
                     if (First == false)
                     {
                         cFoxProOut.Start_New_File();
-                        sBranch = (decimal)dr["Branch"];
-                        sTerminal = (decimal)dr["Terminal"];
+                        dBranch = (decimal)dr["Branch"];
+                        dTerminal = (decimal)dr["Terminal"];
                         DTFinal = (DateTime)dr["DTFinal"];
                         First = true;
                     }
@@ -286,11 +285,11 @@ namespace Archive_Importer
                 {
                     if (First == true)
                     {
-                        cFoxProOut.Write_New_File((int)sBranch, (int)sTerminal, DTFinal);
+                        cFoxProOut.Write_New_File((int)dBranch, (int)dTerminal, DTFinal);
                     }
                     cFoxProOut.Start_New_File();
-                    sBranch = (decimal)dr["Branch"];
-                    sTerminal = (decimal)dr["Terminal"];
+                    dBranch = (decimal)dr["Branch"];
+                    dTerminal = (decimal)dr["Terminal"];
                     DTFinal = (DateTime)dr["DTFinal"];
                     cFoxProOut.Append_Row_Sales((DataSet1.salesRow)dr);
                     First = true;
@@ -298,7 +297,7 @@ namespace Archive_Importer
             }
             if (First == true)
             {
-                cFoxProOut.Write_New_File((int)sBranch, (int)sTerminal, DTFinal);
+                cFoxProOut.Write_New_File((int)dBranch, (int)dTerminal, DTFinal);
             }
         }
 

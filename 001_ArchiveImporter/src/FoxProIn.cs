@@ -17,8 +17,6 @@ namespace Archive_Importer
         /// </summary>
         public bool Open_Foxpro(String path)
         {
-            bool retcode = false;
-
             try
             {
 
@@ -32,14 +30,12 @@ namespace Archive_Importer
             }
             catch (Exception)
             {
-                return retcode;
+                return false;
             }
             return true;
         }
         public bool Load_File(String Filename)
         {
-            bool retcode = false;
-
             // A fresh table is made before the query, so a failed load never leaves the previous
             // file's rows behind.
             dtSales = new DataSet1.salesDataTable();
@@ -51,7 +47,7 @@ namespace Archive_Importer
             }
             catch (Exception)
             {
-                return retcode;
+                return false;
             }
             return true;
         }
