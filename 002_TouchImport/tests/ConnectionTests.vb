@@ -1,7 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.IO
 
-''' <summary>Issue 5: the saved connection settings, the program's SQL connection and the till list.</summary>
+''' <summary>The saved connection settings, the program's SQL connection and the till list.</summary>
 <Collection("SqlServer")>
 Public Class ConnectionTests
     Private ReadOnly db As SqlServerFixture

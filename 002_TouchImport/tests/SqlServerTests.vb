@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 
-''' <summary>The SQL Server stand-in as SqlClient sees it (issue 4): login, typed parameters, batches, procedures, server list.</summary>
+''' <summary>The SQL Server stand-in as SqlClient sees it: login, typed parameters, batches, procedures, server list.</summary>
 <Collection("SqlServer")>
 Public Class SqlServerTests
     Private ReadOnly db As SqlServerFixture
@@ -12,7 +12,7 @@ Public Class SqlServerTests
     <Fact>
     Public Sub Positional_Insert_Keeps_The_Guid()
         Dim g As Guid = Guid.NewGuid()
-        ' cmdBeltarixGroupInsert's text (SQL_Layer.vb)
+        ' cmdBeltarixGroupInsert's text (SQL.GroupCommands.vb)
         db.Q("INSERT INTO [Prog_Group] Values(@GroupIdx,@IdCode,@Desc,'','','','','','',0)", "@GroupIdx", g, "@IdCode", "G1", "@Desc", "Drinks")
         Assert.Equal(g, db.Q("SELECT GroupIdx FROM prog_group WHERE [ID_CODE]=@Id", "@Id", "g1"))
     End Sub
@@ -23,7 +23,7 @@ Public Class SqlServerTests
         db.Q("INSERT INTO Prog_Stock_Sell (StockSellIdx, StockIdx) VALUES (@s, @k) INSERT INTO Touch_Sell (StockSellIdx, PLU_Number, cuniqueid) VALUES (@s, 1, 'BC7')", "@s", sell, "@k", stock)
         Using c As New SqlConnection(db.ConnectionString)
             c.Open()
-            ' cmdCurrentStockUpdateAdd's batch (SQL.8.vb)
+            ' cmdCurrentStockUpdateAdd's batch (SQL.ChargeSheetCommands.vb)
             Dim cmd As New SqlCommand("Declare @StockIdx uniqueidentifier set @stockidx = (SELECT StockIdx FROM Prog_Stock_Sell Inner Join Touch_Sell On Prog_Stock_Sell.StockSellIdx = Touch_Sell.StockSellIdx WHERE Touch_Sell.cuniqueid=@Barcode) if @Stockidx IS NOT NULL begin   if not exists (select * from Status_Current_Stock_By_Location where LocationIdx=@LocationIdx AND StockIdx=@StockIdx)   begin     Insert Into Status_Current_Stock_By_Location (LocationIdx, StockIdx, CurrentStockLevel, LastActivity) VALUES (@LocationIdx, @StockIdx, @Level,GetDate())   end else   begin    Update Status_Current_Stock_By_Location Set CurrentStockLevel=CurrentStockLevel+@Level, LastActivity=GetDate() WHERE LocationIdx=@LocationIdx AND StockIdx=@StockIdx   end  " & vbTab & "INSERT INTO Transaction_Movement (HistoryDate,Transaction_Record_Type,MovementIdx,Movement_Type,Description,Source_LocationIdx,Destination_LocationIdx,SupplierIdx,CreatedDate,Created_UserIdx,ActivityDate,Activity_UserIdx,HeaderStatus,Reference_Code,StockIdx,PQtyBase,SQtyBase,PQtyThis,SQtyThis,PQtyTotal,SQtyTotal,OldCostPrice,OldSupplierCostPrice,NewCostPrice,Quantity,Value,Comment,UnitIdx,TaxIdx) VALUES   (@HistDate,10,@MovementIdx,10,'Imported Stock level','00000001-0001-0001-0001-000000000001',@Locationidx,'00000001-0001-0001-0001-000000000001',GETDATE(),'00000001-0001-0001-0001-000000000001',GETDATE(),'00000001-0001-0001-0001-000000000001',0,'IMPORT',@stockidx,0,@Level,0,@Level,0,0,0,0,0,@Level,0,'Imported','00000001-0001-0001-0001-000000000001','00000001-0001-0001-0001-000000000001') end", c)
             cmd.Parameters.Add("@LocationIdx", SqlDbType.UniqueIdentifier).Value = location
             cmd.Parameters.Add("@Barcode", SqlDbType.Char).Value = "BC7"

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 10: stock items through Import_Stock (pricelevels.dbf present) and Import_Stock_Old (absent), each on a
+''' Stock items through Import_Stock (pricelevels.dbf present) and Import_Stock_Old (absent), each on a
 ''' fresh database, run twice: the second run updates. Item 1001 finds its supplier, department, tax, case unit and
 ''' level unit; item 1002 finds none and gets Default_Guid.
 ''' </summary>

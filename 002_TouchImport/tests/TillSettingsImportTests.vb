@@ -1,9 +1,9 @@
 ''' <summary>
-''' Issue 9: operators, mix and match, hotcodes, reasons, exchange, commission, loyalty, customer display, tenders,
+''' Operators, mix and match, hotcodes, reasons, exchange, commission, loyalty, customer display, tenders,
 ''' receipts and stock levels.
 ''' </summary>
 <Collection("SqlServer")>
-Public Class CategoryTests9
+Public Class TillSettingsImportTests
     Inherits CategoryTestBase
 
     Private ReadOnly till As Guid = Guid.NewGuid()

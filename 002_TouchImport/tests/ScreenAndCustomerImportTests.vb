@@ -1,12 +1,12 @@
 Imports System.IO
 
 ''' <summary>
-''' Issue 7: questions, price shifts, condiments, screens, open prices, customers, customer groups, chalkboard,
+''' Questions, price shifts, condiments, screens, open prices, customers, customer groups, chalkboard,
 ''' post sale comments, menus, enquiry display and charge sheets, each imported twice from a made-up Touch table
 ''' through Import.vb; the second run must update the rows the first one wrote.
 ''' </summary>
 <Collection("SqlServer")>
-Public Class CategoryTests7
+Public Class ScreenAndCustomerImportTests
     Inherits CategoryTestBase
     Private ReadOnly till As Guid = Guid.NewGuid()
 

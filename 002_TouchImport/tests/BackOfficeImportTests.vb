@@ -2,8 +2,8 @@ Imports System.Data.SqlClient
 Imports System.IO
 
 ''' <summary>
-''' A made-up Touch folder and the program's SQL connection to the stand-in, shared by the category tests of
-''' issues 8 and 9. Rows are read back with Q.
+''' A made-up Touch folder and the program's SQL connection to the stand-in, shared by the category tests.
+''' Rows are read back with Q.
 ''' </summary>
 Public MustInherit Class CategoryTestBase
     Implements IDisposable
@@ -42,9 +42,9 @@ Public MustInherit Class CategoryTestBase
     End Function
 End Class
 
-''' <summary>Issue 8: tax rates, VAT shifts, groups, departments, suppliers, units and locations.</summary>
+''' <summary>Tax rates, VAT shifts, groups, departments, suppliers, units and locations.</summary>
 <Collection("SqlServer")>
-Public Class CategoryTests8
+Public Class BackOfficeImportTests
     Inherits CategoryTestBase
 
     Public Sub New(fixture As SqlServerFixture)

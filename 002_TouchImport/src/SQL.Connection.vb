@@ -25,7 +25,7 @@ Partial Module SQL
     ''' </summary>
     Private myPluControl As PLUControl
 
-    'Customer, card and address commands, built by Init_Customer_Commands (SQL.6.vb)
+    'Customer, card and address commands, built by Init_Customer_Commands (SQL.CustomerCommands.vb)
     Private cmdTouchCustomerInsert As SqlCommand
     Private cmdTouchCustomerUpdate As SqlCommand
     Private cmdTouchCustomerFind As SqlCommand
@@ -38,7 +38,7 @@ Partial Module SQL
     Private cmdTouchCustomerAddressUpdate As SqlCommand
     Private cmdTouchCustomerAddressFind As SqlCommand
 
-    'Sell and stock commands, built by Init_Stock_Commands (SQLTOUCH.vb)
+    'Sell and stock commands, built by Init_Stock_Commands (SQL.StockCommands.vb)
     Private cmdTouchSellInsert As SqlCommand
     Private cmdTouchSellUpdate As SqlCommand
     Private cmdTouchSellFind As SqlCommand
