@@ -23,8 +23,8 @@ Partial Class Form1
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(Form1))
-        Me.Label7 = New System.Windows.Forms.Label()
-        Me.UiGroupBox3 = New System.Windows.Forms.GroupBox()
+        Me.lblVersion = New System.Windows.Forms.Label()
+        Me.groupImportOptions = New System.Windows.Forms.GroupBox()
         Me.chkMenus = New System.Windows.Forms.CheckBox()
         Me.comboTill = New System.Windows.Forms.ComboBox()
         Me.chkStocks = New System.Windows.Forms.CheckBox()
@@ -71,67 +71,67 @@ Partial Class Form1
         Me.Label4 = New System.Windows.Forms.Label()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label5 = New System.Windows.Forms.Label()
-        Me.UiButton1 = New System.Windows.Forms.Button()
+        Me.butExit = New System.Windows.Forms.Button()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.butNext = New System.Windows.Forms.Button()
         Me.butBrowse = New System.Windows.Forms.Button()
         Me.FolderBrowserDialog1 = New System.Windows.Forms.FolderBrowserDialog()
-        Me.UiGroupBox3.SuspendLayout()
+        Me.groupImportOptions.SuspendLayout()
         Me.UiGroupBox2.SuspendLayout()
         Me.groupAuthentication.SuspendLayout()
         Me.SuspendLayout()
         '
-        'Label7
+        'lblVersion
         '
-        Me.Label7.BackColor = System.Drawing.Color.Transparent
-        Me.Label7.Location = New System.Drawing.Point(9, 549)
-        Me.Label7.Name = "Label7"
-        Me.Label7.Size = New System.Drawing.Size(451, 16)
-        Me.Label7.TabIndex = 9
-        Me.Label7.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.lblVersion.BackColor = System.Drawing.Color.Transparent
+        Me.lblVersion.Location = New System.Drawing.Point(9, 549)
+        Me.lblVersion.Name = "lblVersion"
+        Me.lblVersion.Size = New System.Drawing.Size(451, 16)
+        Me.lblVersion.TabIndex = 9
+        Me.lblVersion.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
-        'UiGroupBox3
+        'groupImportOptions
         '
-        Me.UiGroupBox3.BackColor = System.Drawing.Color.Transparent
-        Me.UiGroupBox3.Controls.Add(Me.chkMenus)
-        Me.UiGroupBox3.Controls.Add(Me.comboTill)
-        Me.UiGroupBox3.Controls.Add(Me.chkStocks)
-        Me.UiGroupBox3.Controls.Add(Me.chkPostsale)
-        Me.UiGroupBox3.Controls.Add(Me.chkEnquiry)
-        Me.UiGroupBox3.Controls.Add(Me.chkChargeSheets)
-        Me.UiGroupBox3.Controls.Add(Me.chkChalkboard)
-        Me.UiGroupBox3.Controls.Add(Me.chkCustomerGroup)
-        Me.UiGroupBox3.Controls.Add(Me.butNone)
-        Me.UiGroupBox3.Controls.Add(Me.butAll)
-        Me.UiGroupBox3.Controls.Add(Me.chkCustomer)
-        Me.UiGroupBox3.Controls.Add(Me.chkCustDisp)
-        Me.UiGroupBox3.Controls.Add(Me.chkReceipt)
-        Me.UiGroupBox3.Controls.Add(Me.chkTender)
-        Me.UiGroupBox3.Controls.Add(Me.chkLoyalty)
-        Me.UiGroupBox3.Controls.Add(Me.chkCommission)
-        Me.UiGroupBox3.Controls.Add(Me.chkExchange)
-        Me.UiGroupBox3.Controls.Add(Me.chkReason)
-        Me.UiGroupBox3.Controls.Add(Me.chkHotcode)
-        Me.UiGroupBox3.Controls.Add(Me.chkLocation)
-        Me.UiGroupBox3.Controls.Add(Me.chkOperator)
-        Me.UiGroupBox3.Controls.Add(Me.chkMixMatch)
-        Me.UiGroupBox3.Controls.Add(Me.chkOpen)
-        Me.UiGroupBox3.Controls.Add(Me.chkStock)
-        Me.UiGroupBox3.Controls.Add(Me.chkScreen)
-        Me.UiGroupBox3.Controls.Add(Me.chkCondiment)
-        Me.UiGroupBox3.Controls.Add(Me.chkShifts)
-        Me.UiGroupBox3.Controls.Add(Me.chkUnits)
-        Me.UiGroupBox3.Controls.Add(Me.chkQuestion)
-        Me.UiGroupBox3.Controls.Add(Me.chkTax)
-        Me.UiGroupBox3.Controls.Add(Me.chkSuppliers)
-        Me.UiGroupBox3.Controls.Add(Me.chkDepartments)
-        Me.UiGroupBox3.Controls.Add(Me.chkGroups)
-        Me.UiGroupBox3.Location = New System.Drawing.Point(12, 261)
-        Me.UiGroupBox3.Name = "UiGroupBox3"
-        Me.UiGroupBox3.Size = New System.Drawing.Size(448, 234)
-        Me.UiGroupBox3.TabIndex = 4
-        Me.UiGroupBox3.TabStop = False
-        Me.UiGroupBox3.Text = "Import Options"
+        Me.groupImportOptions.BackColor = System.Drawing.Color.Transparent
+        Me.groupImportOptions.Controls.Add(Me.chkMenus)
+        Me.groupImportOptions.Controls.Add(Me.comboTill)
+        Me.groupImportOptions.Controls.Add(Me.chkStocks)
+        Me.groupImportOptions.Controls.Add(Me.chkPostsale)
+        Me.groupImportOptions.Controls.Add(Me.chkEnquiry)
+        Me.groupImportOptions.Controls.Add(Me.chkChargeSheets)
+        Me.groupImportOptions.Controls.Add(Me.chkChalkboard)
+        Me.groupImportOptions.Controls.Add(Me.chkCustomerGroup)
+        Me.groupImportOptions.Controls.Add(Me.butNone)
+        Me.groupImportOptions.Controls.Add(Me.butAll)
+        Me.groupImportOptions.Controls.Add(Me.chkCustomer)
+        Me.groupImportOptions.Controls.Add(Me.chkCustDisp)
+        Me.groupImportOptions.Controls.Add(Me.chkReceipt)
+        Me.groupImportOptions.Controls.Add(Me.chkTender)
+        Me.groupImportOptions.Controls.Add(Me.chkLoyalty)
+        Me.groupImportOptions.Controls.Add(Me.chkCommission)
+        Me.groupImportOptions.Controls.Add(Me.chkExchange)
+        Me.groupImportOptions.Controls.Add(Me.chkReason)
+        Me.groupImportOptions.Controls.Add(Me.chkHotcode)
+        Me.groupImportOptions.Controls.Add(Me.chkLocation)
+        Me.groupImportOptions.Controls.Add(Me.chkOperator)
+        Me.groupImportOptions.Controls.Add(Me.chkMixMatch)
+        Me.groupImportOptions.Controls.Add(Me.chkOpen)
+        Me.groupImportOptions.Controls.Add(Me.chkStock)
+        Me.groupImportOptions.Controls.Add(Me.chkScreen)
+        Me.groupImportOptions.Controls.Add(Me.chkCondiment)
+        Me.groupImportOptions.Controls.Add(Me.chkShifts)
+        Me.groupImportOptions.Controls.Add(Me.chkUnits)
+        Me.groupImportOptions.Controls.Add(Me.chkQuestion)
+        Me.groupImportOptions.Controls.Add(Me.chkTax)
+        Me.groupImportOptions.Controls.Add(Me.chkSuppliers)
+        Me.groupImportOptions.Controls.Add(Me.chkDepartments)
+        Me.groupImportOptions.Controls.Add(Me.chkGroups)
+        Me.groupImportOptions.Location = New System.Drawing.Point(12, 261)
+        Me.groupImportOptions.Name = "groupImportOptions"
+        Me.groupImportOptions.Size = New System.Drawing.Size(448, 234)
+        Me.groupImportOptions.TabIndex = 4
+        Me.groupImportOptions.TabStop = False
+        Me.groupImportOptions.Text = "Import Options"
         '
         'chkMenus
         '
@@ -622,16 +622,16 @@ Partial Class Form1
         Me.Label5.TabIndex = 7
         Me.Label5.Text = "Server Name"
         '
-        'UiButton1
+        'butExit
         '
-        Me.UiButton1.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(220, Byte), Integer))
-        Me.UiButton1.ImageIndex = 2
-        Me.UiButton1.Location = New System.Drawing.Point(361, 501)
-        Me.UiButton1.Name = "UiButton1"
-        Me.UiButton1.Size = New System.Drawing.Size(99, 42)
-        Me.UiButton1.TabIndex = 8
-        Me.UiButton1.Text = "EXIT"
-        Me.UiButton1.UseVisualStyleBackColor = False
+        Me.butExit.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(220, Byte), Integer), CType(CType(220, Byte), Integer))
+        Me.butExit.ImageIndex = 2
+        Me.butExit.Location = New System.Drawing.Point(361, 501)
+        Me.butExit.Name = "butExit"
+        Me.butExit.Size = New System.Drawing.Size(99, 42)
+        Me.butExit.TabIndex = 8
+        Me.butExit.Text = "EXIT"
+        Me.butExit.UseVisualStyleBackColor = False
         '
         'Label1
         '
@@ -675,13 +675,13 @@ Partial Class Form1
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(472, 572)
-        Me.Controls.Add(Me.Label7)
-        Me.Controls.Add(Me.UiGroupBox3)
+        Me.Controls.Add(Me.lblVersion)
+        Me.Controls.Add(Me.groupImportOptions)
         Me.Controls.Add(Me.UiGroupBox2)
         Me.Controls.Add(Me.editPath)
         Me.Controls.Add(Me.butBrowse)
         Me.Controls.Add(Me.butNext)
-        Me.Controls.Add(Me.UiButton1)
+        Me.Controls.Add(Me.butExit)
         Me.Controls.Add(Me.Label1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
         Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
@@ -689,8 +689,8 @@ Partial Class Form1
         Me.Name = "Form1"
         Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Hide
         Me.Text = "Import From Beltarix Pos 3"
-        Me.UiGroupBox3.ResumeLayout(False)
-        Me.UiGroupBox3.PerformLayout()
+        Me.groupImportOptions.ResumeLayout(False)
+        Me.groupImportOptions.PerformLayout()
         Me.UiGroupBox2.ResumeLayout(False)
         Me.UiGroupBox2.PerformLayout()
         Me.groupAuthentication.ResumeLayout(False)
@@ -709,11 +709,11 @@ Partial Class Form1
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label5 As System.Windows.Forms.Label
-    Friend WithEvents UiButton1 As System.Windows.Forms.Button
+    Friend WithEvents butExit As System.Windows.Forms.Button
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents butNext As System.Windows.Forms.Button
     Friend WithEvents butBrowse As System.Windows.Forms.Button
-    Friend WithEvents UiGroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents groupImportOptions As System.Windows.Forms.GroupBox
     Friend WithEvents chkGroups As System.Windows.Forms.CheckBox
     Friend WithEvents editPath As System.Windows.Forms.TextBox
     Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
@@ -727,7 +727,7 @@ Partial Class Form1
     Friend WithEvents chkQuestion As System.Windows.Forms.CheckBox
     Friend WithEvents chkTax As System.Windows.Forms.CheckBox
     Friend WithEvents chkOpen As System.Windows.Forms.CheckBox
-    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents lblVersion As System.Windows.Forms.Label
     Friend WithEvents chkOperator As System.Windows.Forms.CheckBox
     Friend WithEvents chkMixMatch As System.Windows.Forms.CheckBox
     Friend WithEvents butNone As System.Windows.Forms.Button

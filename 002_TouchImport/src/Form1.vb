@@ -32,8 +32,8 @@ Partial Public Class Form1
         editPath.Text = "C:\Touch\Data"
         Update_Controls()
         bLoading = False
-        Me.Text = String.Format("Touch Importer")
-        Label7.Text = String.Format("Version {0}.{1}.{2} Build {3}  (C) Contoso Ltd 2012-2017", My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build, My.Application.Info.Version.MinorRevision)
+        Me.Text = "Touch Importer"
+        lblVersion.Text = String.Format("Version {0}.{1}.{2} Build {3}  (C) Contoso Ltd 2012-2017", My.Application.Info.Version.Major, My.Application.Info.Version.Minor, My.Application.Info.Version.Build, My.Application.Info.Version.MinorRevision)
     End Sub
 
     Private Sub comboServers_DropDown(ByVal sender As Object, ByVal e As System.EventArgs) Handles comboServers.DropDown
@@ -85,14 +85,14 @@ Partial Public Class Form1
 
     Private Sub Update_Controls()
         butNext.Enabled = False
-        UiGroupBox3.Visible = False
+        groupImportOptions.Visible = False
         If editPath.Text > "" Then
             If System.IO.Directory.Exists(editPath.Text) Then
                 ' The import button and the options panel appear only when the folder holds
                 ' Groups.dbf.
                 If System.IO.File.Exists(editPath.Text & "\Groups.dbf") = False Then Exit Sub
                 butNext.Enabled = True
-                UiGroupBox3.Visible = True
+                groupImportOptions.Visible = True
             End If
         End If
     End Sub
@@ -107,7 +107,7 @@ Partial Public Class Form1
         Call Update_Controls()
     End Sub
 
-    Private Sub UiButton1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UiButton1.Click
+    Private Sub butExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butExit.Click
         Me.Close()
     End Sub
 
@@ -320,7 +320,7 @@ Partial Public Class Form1
         Me.BringToFront()
     End Sub
 
-    Private Sub chkTillspecifif_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkScreen.CheckStateChanged, _
+    Private Sub chkTillSpecific_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkScreen.CheckStateChanged, _
         chkOperator.CheckStateChanged, chkMixMatch.CheckStateChanged, chkReceipt.CheckStateChanged, chkChalkboard.CheckStateChanged, chkChargeSheets.CheckStateChanged, _
         chkStocks.CheckStateChanged
         Dim cb As System.Windows.Forms.CheckBox
@@ -331,9 +331,9 @@ Partial Public Class Form1
             Else
                 ' The user is asked each time Stock Levels is ticked. Unticking resets to
                 ' overwrite mode. bAddMode is passed on to Import_Stocks.
-                bAddMode = IIf(MsgBox("Do you wish To add the stock levels To existing values" & vbNewLine & _
+                bAddMode = (MsgBox("Do you wish To add the stock levels To existing values" & vbNewLine & _
                         "YES = Add To existing values" & vbNewLine & _
-                        "NO = Overwrite existing values", MsgBoxStyle.YesNo, "Stock Level Import Mode") = MsgBoxResult.Yes, True, False)
+                        "NO = Overwrite existing values", MsgBoxStyle.YesNo, "Stock Level Import Mode") = MsgBoxResult.Yes)
             End If
         End If
         chkStocks.Text = "Stock Levels" + IIf(bAddMode, "(ADD)", "")
@@ -476,7 +476,7 @@ Partial Public Class Form1
     ''' Cancelling the engineer dialog unticks Locations again. CheckedChanged, because Mono raises
     ''' CheckStateChanged only for a click, not when SELECT ALL sets Checked.
     ''' </summary>
-    Private Sub chkLocation_CheckStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLocation.CheckedChanged
+    Private Sub chkLocation_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkLocation.CheckedChanged
         If chkLocation.Checked = False Then Exit Sub
         Dim engineerForm As New FormEngineer
         Dim response As Windows.Forms.DialogResult = engineerForm.ShowDialog()

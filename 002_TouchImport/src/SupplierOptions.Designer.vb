@@ -23,13 +23,13 @@ Partial Class SupplierOptions
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.UiGroupBox1 = New System.Windows.Forms.GroupBox()
-        Me.UiComboBox4 = New System.Windows.Forms.ComboBox()
-        Me.UiComboBox3 = New System.Windows.Forms.ComboBox()
-        Me.UiComboBox2 = New System.Windows.Forms.ComboBox()
+        Me.comboAddressField4 = New System.Windows.Forms.ComboBox()
+        Me.comboAddressField3 = New System.Windows.Forms.ComboBox()
+        Me.comboAddressField2 = New System.Windows.Forms.ComboBox()
         Me.Label3 = New System.Windows.Forms.Label()
         Me.Label4 = New System.Windows.Forms.Label()
         Me.Label2 = New System.Windows.Forms.Label()
-        Me.UiComboBox1 = New System.Windows.Forms.ComboBox()
+        Me.comboAddressField1 = New System.Windows.Forms.ComboBox()
         Me.Label1 = New System.Windows.Forms.Label()
         Me.butNext = New System.Windows.Forms.Button()
         Me.UiGroupBox1.SuspendLayout()
@@ -37,13 +37,13 @@ Partial Class SupplierOptions
         '
         'UiGroupBox1
         '
-        Me.UiGroupBox1.Controls.Add(Me.UiComboBox4)
-        Me.UiGroupBox1.Controls.Add(Me.UiComboBox3)
-        Me.UiGroupBox1.Controls.Add(Me.UiComboBox2)
+        Me.UiGroupBox1.Controls.Add(Me.comboAddressField4)
+        Me.UiGroupBox1.Controls.Add(Me.comboAddressField3)
+        Me.UiGroupBox1.Controls.Add(Me.comboAddressField2)
         Me.UiGroupBox1.Controls.Add(Me.Label3)
         Me.UiGroupBox1.Controls.Add(Me.Label4)
         Me.UiGroupBox1.Controls.Add(Me.Label2)
-        Me.UiGroupBox1.Controls.Add(Me.UiComboBox1)
+        Me.UiGroupBox1.Controls.Add(Me.comboAddressField1)
         Me.UiGroupBox1.Controls.Add(Me.Label1)
         Me.UiGroupBox1.Controls.Add(Me.butNext)
         Me.UiGroupBox1.Dock = System.Windows.Forms.DockStyle.Fill
@@ -53,31 +53,31 @@ Partial Class SupplierOptions
         Me.UiGroupBox1.TabIndex = 0
         Me.UiGroupBox1.TabStop = False
         '
-        'UiComboBox4
+        'comboAddressField4
         '
-        Me.UiComboBox4.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
-        Me.UiComboBox4.Location = New System.Drawing.Point(15, 156)
-        Me.UiComboBox4.Name = "UiComboBox4"
-        Me.UiComboBox4.Size = New System.Drawing.Size(249, 21)
-        Me.UiComboBox4.TabIndex = 7
-        Me.UiComboBox4.Text = "v"
+        Me.comboAddressField4.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
+        Me.comboAddressField4.Location = New System.Drawing.Point(15, 156)
+        Me.comboAddressField4.Name = "comboAddressField4"
+        Me.comboAddressField4.Size = New System.Drawing.Size(249, 21)
+        Me.comboAddressField4.TabIndex = 7
+        Me.comboAddressField4.Text = "v"
         '
-        'UiComboBox3
+        'comboAddressField3
         '
-        Me.UiComboBox3.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
-        Me.UiComboBox3.Location = New System.Drawing.Point(15, 112)
-        Me.UiComboBox3.Name = "UiComboBox3"
-        Me.UiComboBox3.Size = New System.Drawing.Size(249, 21)
-        Me.UiComboBox3.TabIndex = 5
-        Me.UiComboBox3.Text = "v"
+        Me.comboAddressField3.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
+        Me.comboAddressField3.Location = New System.Drawing.Point(15, 112)
+        Me.comboAddressField3.Name = "comboAddressField3"
+        Me.comboAddressField3.Size = New System.Drawing.Size(249, 21)
+        Me.comboAddressField3.TabIndex = 5
+        Me.comboAddressField3.Text = "v"
         '
-        'UiComboBox2
+        'comboAddressField2
         '
-        Me.UiComboBox2.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
-        Me.UiComboBox2.Location = New System.Drawing.Point(15, 68)
-        Me.UiComboBox2.Name = "UiComboBox2"
-        Me.UiComboBox2.Size = New System.Drawing.Size(249, 21)
-        Me.UiComboBox2.TabIndex = 3
+        Me.comboAddressField2.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
+        Me.comboAddressField2.Location = New System.Drawing.Point(15, 68)
+        Me.comboAddressField2.Name = "comboAddressField2"
+        Me.comboAddressField2.Size = New System.Drawing.Size(249, 21)
+        Me.comboAddressField2.TabIndex = 3
         '
         'Label3
         '
@@ -109,13 +109,13 @@ Partial Class SupplierOptions
         Me.Label2.TabIndex = 2
         Me.Label2.Text = "Address Field 2"
         '
-        'UiComboBox1
+        'comboAddressField1
         '
-        Me.UiComboBox1.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
-        Me.UiComboBox1.Location = New System.Drawing.Point(15, 25)
-        Me.UiComboBox1.Name = "UiComboBox1"
-        Me.UiComboBox1.Size = New System.Drawing.Size(249, 21)
-        Me.UiComboBox1.TabIndex = 1
+        Me.comboAddressField1.Items.AddRange(New Object() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"})
+        Me.comboAddressField1.Location = New System.Drawing.Point(15, 25)
+        Me.comboAddressField1.Name = "comboAddressField1"
+        Me.comboAddressField1.Size = New System.Drawing.Size(249, 21)
+        Me.comboAddressField1.TabIndex = 1
         '
         'Label1
         '
@@ -158,10 +158,10 @@ Partial Class SupplierOptions
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label4 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents UiComboBox1 As System.Windows.Forms.ComboBox
+    Friend WithEvents comboAddressField1 As System.Windows.Forms.ComboBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents butNext As System.Windows.Forms.Button
-    Friend WithEvents UiComboBox4 As System.Windows.Forms.ComboBox
-    Friend WithEvents UiComboBox3 As System.Windows.Forms.ComboBox
-    Friend WithEvents UiComboBox2 As System.Windows.Forms.ComboBox
+    Friend WithEvents comboAddressField4 As System.Windows.Forms.ComboBox
+    Friend WithEvents comboAddressField3 As System.Windows.Forms.ComboBox
+    Friend WithEvents comboAddressField2 As System.Windows.Forms.ComboBox
 End Class

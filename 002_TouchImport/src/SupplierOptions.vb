@@ -7,12 +7,12 @@ Public Class SupplierOptions
         Dim impChoices As String() = New String() {"Address Line 1", "Address Line 2", "Town", "County", "Postcode", "Country"}
 
         'Programme opens with the Import choices from before....
-        UiComboBox1.SelectedIndex = If(SupplierImport(0) < 0, -1, UiComboBox1.Items.IndexOf(impChoices(SupplierImport(0))))
-        ' UiComboBox1's list serves all four boxes only while each holds the same six items in the
+        comboAddressField1.SelectedIndex = If(SupplierImport(0) < 0, -1, comboAddressField1.Items.IndexOf(impChoices(SupplierImport(0))))
+        ' comboAddressField1's list serves all four boxes only while each holds the same six items in the
         ' same order.
-        UiComboBox2.SelectedIndex = If(SupplierImport(1) < 0, -1, UiComboBox1.Items.IndexOf(impChoices(SupplierImport(1))))
-        UiComboBox3.SelectedIndex = If(SupplierImport(2) < 0, -1, UiComboBox1.Items.IndexOf(impChoices(SupplierImport(2))))
-        UiComboBox4.SelectedIndex = If(SupplierImport(3) < 0, -1, UiComboBox1.Items.IndexOf(impChoices(SupplierImport(3))))
+        comboAddressField2.SelectedIndex = If(SupplierImport(1) < 0, -1, comboAddressField1.Items.IndexOf(impChoices(SupplierImport(1))))
+        comboAddressField3.SelectedIndex = If(SupplierImport(2) < 0, -1, comboAddressField1.Items.IndexOf(impChoices(SupplierImport(2))))
+        comboAddressField4.SelectedIndex = If(SupplierImport(3) < 0, -1, comboAddressField1.Items.IndexOf(impChoices(SupplierImport(3))))
 
         ' Add any initialization after the InitializeComponent() call.
 
@@ -25,10 +25,10 @@ Public Class SupplierOptions
     ''' </summary>
     Private Sub butNext_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles butNext.Click
         'On the close of the form....
-        SupplierImport(0) = UiComboBox1.FindStringExact(UiComboBox1.Text)
-        SupplierImport(1) = UiComboBox2.FindStringExact(UiComboBox2.Text)
-        SupplierImport(2) = UiComboBox3.FindStringExact(UiComboBox3.Text)
-        SupplierImport(3) = UiComboBox4.FindStringExact(UiComboBox4.Text)
+        SupplierImport(0) = comboAddressField1.FindStringExact(comboAddressField1.Text)
+        SupplierImport(1) = comboAddressField2.FindStringExact(comboAddressField2.Text)
+        SupplierImport(2) = comboAddressField3.FindStringExact(comboAddressField3.Text)
+        SupplierImport(3) = comboAddressField4.FindStringExact(comboAddressField4.Text)
         Me.Close()
 
     End Sub

@@ -124,8 +124,8 @@ Public Class BackOfficeImportTests
             ' Supplier Options reopens a field saved without a choice as none, and saves a typed text as -1.
             SupplierImport = {5, 3, 1, -1}
             Using dlg As New SupplierOptions
-                Assert.Equal(-1, dlg.UiComboBox4.SelectedIndex)
-                dlg.UiComboBox4.Text = "Head Office"
+                Assert.Equal(-1, dlg.comboAddressField4.SelectedIndex)
+                dlg.comboAddressField4.Text = "Head Office"
                 GetType(SupplierOptions).GetMethod("butNext_Click", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dlg, {Nothing, Nothing})
             End Using
             Assert.Equal({5, 3, 1, -1}, SupplierImport)
