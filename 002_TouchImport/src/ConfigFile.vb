@@ -146,7 +146,7 @@ Public Class ConfigFile
 
             oNode = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & KeyValue)
             If oNode IsNot Nothing Then
-                Return IIf(Val(oNode.InnerText) = 0, False, True)
+                Return Val(oNode.InnerText) <> 0
             End If
 
         End If
@@ -175,7 +175,6 @@ Public Class ConfigFile
 
     Public Function Read_Coded_Value(ByVal KeyValue As String, ByVal DefaultValue As String) As String
 
-        Dim ASCIIEnc As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
         Dim oNode As XmlNode
 
         If m_bOpen Then
@@ -194,7 +193,6 @@ Public Class ConfigFile
 
     Public Function Read_Coded_Value(ByVal KeyValue As String, ByVal DefaultValue As String, ByVal strKey As String) As String
 
-        Dim ASCIIEnc As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
         Dim oNode As XmlNode
 
         If m_bOpen Then
@@ -266,7 +264,6 @@ Public Class ConfigFile
 
     Public Function Write_Coded_Value(ByVal SectionValue As String, ByVal KeyValue As String, ByVal NewValue As String) As Boolean
 
-        Dim ASCIIEnc As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
         Dim oNode As XmlElement
         Dim strValue As String
         Dim MyCrypt As New Cryptos
@@ -301,7 +298,6 @@ Public Class ConfigFile
 
     Public Function Write_Coded_Value(ByVal SectionValue As String, ByVal KeyValue As String, ByVal NewValue As String, ByVal strKey As String) As Boolean
 
-        Dim ASCIIEnc As System.Text.ASCIIEncoding = New System.Text.ASCIIEncoding()
         Dim oNode As XmlElement
         Dim strValue As String
         Dim MyCrypt As New Cryptos(strKey)
@@ -407,7 +403,7 @@ Public Class ConfigFile
 
 #End Region
 
-#Region " _Confige Configure Files "
+#Region " Get_First_Node_Primary "
 
     Public Function Get_First_Node_Primary(ByVal SectionValue) As Boolean
 
@@ -433,7 +429,7 @@ Public Class ConfigFile
         Dim oNode As XmlNode
         Dim strSplitKey() As String
 
-        Dim oNodeUsers As XmlElement
+        Dim oNodeChild As XmlElement
         Dim i As Integer
         Dim strNodePath As String
 
@@ -445,10 +441,10 @@ Public Class ConfigFile
             xmlConfig.AppendChild(oNode)
         End If
 
-        oNodeUsers = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
-        If oNodeUsers Is Nothing Then
-            oNodeUsers = xmlConfig.CreateNode(XmlNodeType.Element, SectionValue, xmlConfig.NamespaceURI)
-            oNode.AppendChild(oNodeUsers)
+        oNodeChild = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
+        If oNodeChild Is Nothing Then
+            oNodeChild = xmlConfig.CreateNode(XmlNodeType.Element, SectionValue, xmlConfig.NamespaceURI)
+            oNode.AppendChild(oNodeChild)
         End If
 
         oNode = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
@@ -456,17 +452,17 @@ Public Class ConfigFile
         strNodePath = m_strConfigBase & "/" & SectionValue
         For i = 0 To strSplitKey.Length - 2
             strNodePath = strNodePath & "/" & strSplitKey(i)
-            oNodeUsers = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
-            If oNodeUsers Is Nothing Then
-                oNodeUsers = xmlConfig.CreateNode(XmlNodeType.Element, strSplitKey(i), xmlConfig.NamespaceURI)
-                oNode.AppendChild(oNodeUsers)
+            oNodeChild = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
+            If oNodeChild Is Nothing Then
+                oNodeChild = xmlConfig.CreateNode(XmlNodeType.Element, strSplitKey(i), xmlConfig.NamespaceURI)
+                oNode.AppendChild(oNodeChild)
             End If
             oNode = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
         Next
 
-        oNodeUsers = xmlConfig.CreateElement(strSplitKey(i))
-        oNodeUsers.InnerText = ""
-        oNode.AppendChild(oNodeUsers)
+        oNodeChild = xmlConfig.CreateElement(strSplitKey(i))
+        oNodeChild.InnerText = ""
+        oNode.AppendChild(oNodeChild)
 
     End Sub
 
@@ -475,7 +471,7 @@ Public Class ConfigFile
         Dim oNode As XmlNode
         Dim strSplitKey() As String
 
-        Dim oNodeUsers As XmlElement
+        Dim oNodeChild As XmlElement
         Dim i As Integer
         Dim strNodePath As String
 
@@ -487,10 +483,10 @@ Public Class ConfigFile
             xmlConfig.AppendChild(oNode)
         End If
 
-        oNodeUsers = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
-        If oNodeUsers Is Nothing Then
-            oNodeUsers = xmlConfig.CreateNode(XmlNodeType.Element, SectionValue, xmlConfig.NamespaceURI)
-            oNode.AppendChild(oNodeUsers)
+        oNodeChild = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
+        If oNodeChild Is Nothing Then
+            oNodeChild = xmlConfig.CreateNode(XmlNodeType.Element, SectionValue, xmlConfig.NamespaceURI)
+            oNode.AppendChild(oNodeChild)
         End If
 
         oNode = xmlConfig.DocumentElement.SelectSingleNode(m_strConfigBase & "/" & SectionValue)
@@ -498,17 +494,17 @@ Public Class ConfigFile
         strNodePath = m_strConfigBase & "/" & SectionValue
         For i = 0 To strSplitKey.Length - 2
             strNodePath = strNodePath & "/" & strSplitKey(i)
-            oNodeUsers = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
-            If oNodeUsers Is Nothing Then
-                oNodeUsers = xmlConfig.CreateNode(XmlNodeType.Element, strSplitKey(i), xmlConfig.NamespaceURI)
-                oNode.AppendChild(oNodeUsers)
+            oNodeChild = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
+            If oNodeChild Is Nothing Then
+                oNodeChild = xmlConfig.CreateNode(XmlNodeType.Element, strSplitKey(i), xmlConfig.NamespaceURI)
+                oNode.AppendChild(oNodeChild)
             End If
             oNode = xmlConfig.DocumentElement.SelectSingleNode(strNodePath)
         Next
 
-        oNodeUsers = xmlConfig.CreateElement(strSplitKey(i))
-        oNodeUsers.InnerText = NewValue
-        oNode.AppendChild(oNodeUsers)
+        oNodeChild = xmlConfig.CreateElement(strSplitKey(i))
+        oNodeChild.InnerText = NewValue
+        oNode.AppendChild(oNodeChild)
 
     End Sub
 
@@ -535,12 +531,11 @@ Public Class ConfigFile
 
     End Function
 
-    ' Check for a particular line in a File
+    ' True when any line of the file contains keyword
     Private Function ScanFile(ByVal filename As String, ByRef keyword As String) As Boolean
         Dim blnFound As Boolean = False
         Using sr As StreamReader = New StreamReader(filename)
             Dim str As String = sr.ReadLine()
-            Dim fileasarray As Boolean = False
             While str IsNot Nothing
                 If str.Contains(keyword) Then
                     blnFound = True

@@ -5,7 +5,7 @@ Module GlobalData
 
         sSettingsFolder = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\ObriMex\BeltarixPosImport"
         If Not System.IO.Directory.Exists(sSettingsFolder) Then
-            System.IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) + "\ObriMex\BeltarixPosImport")
+            System.IO.Directory.CreateDirectory(sSettingsFolder)
         End If
 
         cfgSettings = New ConfigFile("Settings.cfg", "Settings")

@@ -20,10 +20,10 @@ Module Log
         If Not Directory.Exists(sPath & "\Logs") Then
             Directory.CreateDirectory(sPath & "\Logs")
         End If
-        If File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\BelveTix\Logs\SyriZaImport.log") Then
-            System.IO.File.Delete(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\BelveTix\Logs\SyriZaImport.log")
+        If File.Exists(sPath & "\Logs\SyriZaImport.log") Then
+            System.IO.File.Delete(sPath & "\Logs\SyriZaImport.log")
         End If
-        logStream = New StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\BelveTix\Logs\SyriZaImport.log")
+        logStream = New StreamWriter(sPath & "\Logs\SyriZaImport.log")
     End Sub
     Public Sub Close_Log()
         logStream.Close()
