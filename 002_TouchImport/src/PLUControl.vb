@@ -166,7 +166,7 @@ Public Class PLUControl
 
         If m_Connection.State <> ConnectionState.Open Then
 
-            Dim cmdQuery As New SqlCommand("EXEC spGetLastML790Plu", m_Connection)
+            Dim cmdQuery As SqlCommand
             m_Connection.Open()
 
             ' The VALUES list pairs with the column list by position, and each placeholder is
@@ -177,7 +177,7 @@ Public Class PLUControl
 
             cmdQuery = New SqlCommand(sQuery, m_Connection)
 
-            ' The Guid is passed in its string form, the same way Renunber_Plu passes it in its
+            ' The Guid is passed in its string form, the same way Renumber_Plu passes it in its
             ' WHERE clause.
             cmdQuery.Parameters.AddWithValue("@StockSellIdx", StockSellIdx.ToString)
             cmdQuery.Parameters.AddWithValue("@PLUNumber", PluNumber)
@@ -197,13 +197,13 @@ Public Class PLUControl
             cmdQuery.Parameters.AddWithValue("@max", 0)
             cmdQuery.Parameters.AddWithValue("@Stop", 0)
             cmdQuery.Parameters.AddWithValue("@mixmatch", 0)
-            ' The all-zero Guid is the default for every Guid link column in this insert.
-            cmdQuery.Parameters.AddWithValue("@pshift1", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@pshift2", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@pshift3", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@pshift4", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@pshift5", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@pshift6", New Guid("00000000-0000-0000-0000-000000000000"))
+            ' Guid.Empty is the default for the shift, condiment, question and cuovlabel links.
+            cmdQuery.Parameters.AddWithValue("@pshift1", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@pshift2", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@pshift3", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@pshift4", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@pshift5", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@pshift6", Guid.Empty)
             cmdQuery.Parameters.AddWithValue("@followon", "")
             cmdQuery.Parameters.AddWithValue("@bonus", 0)
             cmdQuery.Parameters.AddWithValue("@kitchen", 0)
@@ -213,15 +213,15 @@ Public Class PLUControl
             cmdQuery.Parameters.AddWithValue("@comment2", "")
             cmdQuery.Parameters.AddWithValue("@comment3", "")
             cmdQuery.Parameters.AddWithValue("@location", "")
-            cmdQuery.Parameters.AddWithValue("@condiment1", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@condiment2", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@condiment3", New Guid("00000000-0000-0000-0000-000000000000"))
-            ' Every unitidx column gets the same fixed Guid by default, not the all-zero one.
-            cmdQuery.Parameters.AddWithValue("@unitidx2", New Guid("00000001-0001-0001-0001-000000000001"))
-            cmdQuery.Parameters.AddWithValue("@unitidx3", New Guid("00000001-0001-0001-0001-000000000001"))
-            cmdQuery.Parameters.AddWithValue("@unitidx4", New Guid("00000001-0001-0001-0001-000000000001"))
-            cmdQuery.Parameters.AddWithValue("@unitidx5", New Guid("00000001-0001-0001-0001-000000000001"))
-            cmdQuery.Parameters.AddWithValue("@unitidx6", New Guid("00000001-0001-0001-0001-000000000001"))
+            cmdQuery.Parameters.AddWithValue("@condiment1", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@condiment2", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@condiment3", Guid.Empty)
+            ' Every unitidx column gets Default_Guid, not Guid.Empty.
+            cmdQuery.Parameters.AddWithValue("@unitidx2", Default_Guid)
+            cmdQuery.Parameters.AddWithValue("@unitidx3", Default_Guid)
+            cmdQuery.Parameters.AddWithValue("@unitidx4", Default_Guid)
+            cmdQuery.Parameters.AddWithValue("@unitidx5", Default_Guid)
+            cmdQuery.Parameters.AddWithValue("@unitidx6", Default_Guid)
             ' Date columns get a fixed date instead of NULL.
             cmdQuery.Parameters.AddWithValue("@lastsold", New Date(2000, 1, 1))
             cmdQuery.Parameters.AddWithValue("@lastrece", New Date(2000, 1, 1))
@@ -229,9 +229,9 @@ Public Class PLUControl
             cmdQuery.Parameters.AddWithValue("@serialmin", 0)
             cmdQuery.Parameters.AddWithValue("@serialmax", 0)
             cmdQuery.Parameters.AddWithValue("@opcomment", "")
-            cmdQuery.Parameters.AddWithValue("@question1", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@question2", New Guid("00000000-0000-0000-0000-000000000000"))
-            cmdQuery.Parameters.AddWithValue("@question3", New Guid("00000000-0000-0000-0000-000000000000"))
+            cmdQuery.Parameters.AddWithValue("@question1", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@question2", Guid.Empty)
+            cmdQuery.Parameters.AddWithValue("@question3", Guid.Empty)
             cmdQuery.Parameters.AddWithValue("@comprece", False)
             cmdQuery.Parameters.AddWithValue("@opening", 0)
             cmdQuery.Parameters.AddWithValue("@stockin", 0)
@@ -259,7 +259,7 @@ Public Class PLUControl
             cmdQuery.Parameters.AddWithValue("@cwmgroup", "")
             cmdQuery.Parameters.AddWithValue("@cwmplu", "")
             cmdQuery.Parameters.AddWithValue("@nuovqty", 0)
-            cmdQuery.Parameters.AddWithValue("@cuovlabel", New Guid("00000000-0000-0000-0000-000000000000"))
+            cmdQuery.Parameters.AddWithValue("@cuovlabel", Guid.Empty)
             cmdQuery.Parameters.AddWithValue("@nweight", 1)
             cmdQuery.Parameters.AddWithValue("@lweighable", False)
             cmdQuery.Parameters.AddWithValue("@cgroupid", "")
@@ -381,7 +381,7 @@ Public Class PLUControl
     ''' <summary>
     ''' Sets PLU_Number on the row matching StockSellIdx. Any error reaches the caller.
     ''' </summary>
-    Public Sub Renunber_Plu(ByVal StockSellIdx As Guid, ByVal lPlu As Int64)
+    Public Sub Renumber_Plu(ByVal StockSellIdx As Guid, ByVal lPlu As Int64)
 
         If Not m_Connection.State = ConnectionState.Open Then
 
