@@ -102,14 +102,14 @@ Public Class BackOfficeImportTests
     Public Sub A_Blank_Group_Is_Skipped_And_The_Others_Import()
         ' Import_Group shows a message box for the blank row, so its loader and row importer run here directly.
         Make("groups", "ID C(10);CUNIQUEID C(10);EXPCODE C(10);LNOSOSTK L;LNOREFUND L;LDEFAULT L;DTLASTEDIT T",
-             {"C8BLANK1", "BG1"}, {"  ", "BG2"}, {"C8BLANK2", "BG3"})
+             {"G8BLANK1", "BG1"}, {"  ", "BG2"}, {"G8BLANK2", "BG3"})
         Load_Group_Data()
         bBlankFound = False
         Dim results = dstouch.Tables("groups").Rows.Cast(Of DataRow).Select(Function(r) Import_Touch_Group(r)).ToList()
         Assert.Equal({True, False, True}, results)
         Assert.True(bBlankFound)
         Assert.Equal(0, Q("SELECT COUNT(*) FROM Touch_Group WHERE Cuniqueid='BG2'"))
-        Assert.Equal(2, Q("SELECT COUNT(*) FROM Prog_Group WHERE ID_CODE LIKE 'C8BLANK%'"))
+        Assert.Equal(2, Q("SELECT COUNT(*) FROM Prog_Group WHERE ID_CODE LIKE 'G8BLANK%'"))
     End Sub
 
     <Fact>
