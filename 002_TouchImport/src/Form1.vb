@@ -192,7 +192,7 @@ Partial Public Class Form1
             groupAuthentication.Enabled = False
         Else
             textUsername.Text = selectedUsername
-            textPassword.Text = selectedpassword
+            textPassword.Text = selectedPassword
             groupAuthentication.Enabled = True
         End If
     End Sub

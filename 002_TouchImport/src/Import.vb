@@ -45,9 +45,8 @@ Module Import
         Status.Update_Item("....", "Complete")
 
         intCount = 1
-        ' TAXSHIFTPROFILES has no load call of its own, so it must already be in dstouch when this
-        ' point is reached. Tables returns Nothing for an unknown name, and the count would then
-        ' throw.
+        ' TAXSHIFTPROFILES was loaded with VATRATES by Load_Tax_Data above. Tables returns Nothing
+        ' for an unknown name, and the count would then throw.
         Status.Add_Item("Loading VAT Shifts")
         Status.Update_Item(" .. ", dstouch.Tables("TAXSHIFTPROFILES").Rows.Count.ToString & " loaded")
         Log.Write_Log_File("Importing VAT Shifts (" & dstouch.Tables("TAXSHIFTPROFILES").Rows.Count.ToString & ")")
@@ -135,7 +134,7 @@ Module Import
         Dim intCount As Integer = 1
 
         Status.Add_Item("Loading Suppliers")
-        Load_SUPPLIER_Data()
+        Load_Supplier_Data()
         Status.Update_Item(" .. ", dstouch.Tables("supplier").Rows.Count.ToString & " loaded")
         Log.Write_Log_File("Importing Suppliers (" & dstouch.Tables("supplier").Rows.Count.ToString & ")")
         Status.Add_Item("Importing Suppliers")
@@ -184,7 +183,7 @@ Module Import
         intCount = 1
 
         Status.Add_Item("Importing Choices")
-        ' QuestionChoice has no load call of its own and must already be in dstouch by this point.
+        ' QuestionChoice was loaded with questions by Load_Question_Data above.
         For Each myRow As DataRow In dstouch.Tables("QuestionChoice").Rows
             Status.Update_Item("....", intCount.ToString)
             If (Import_Touch_Question_Choice(myRow) = False) Then
@@ -241,9 +240,8 @@ Module Import
 
     ''' <summary>
     ''' Runs four passes in order: buttons, charge sheet buttons, department buttons and screen
-    ''' titles. A failure in one pass returns before the later passes run. Only the button table is
-    ''' loaded here; the other three must already be in dstouch. tillidx is passed unchanged to
-    ''' every row.
+    ''' titles. A failure in one pass returns before the later passes run. Load_Screen_Data loads
+    ''' all four tables. tillidx is passed unchanged to every row.
     ''' </summary>
     Public Sub Import_Screen(ByVal tillidx As Guid)
         Dim intCount As Integer = 1
@@ -832,7 +830,7 @@ Module Import
         If (Load_Chalkboard(strPath) = True) Then
             Log.Write_Log_File("Importing Chalkboard")
             Status.Add_Item("Importing Chalkboard")
-            Status.Update_Item("....", 1)
+            Status.Update_Item("....", "1")
             If (Import_Touch_Chalkboard(tillidx) = False) Then
                 Status.Update_Item("....", "Failed at 1")
                 Exit Sub

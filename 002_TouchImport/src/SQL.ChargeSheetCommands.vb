@@ -29,7 +29,7 @@ Partial Module SQL
     Dim cmdCurrentStockUpdateAdd As SqlCommand
 
     ''' <summary>
-    ''' Builds the charge sheet, sheet title and access entry commands. These are built once and
+    ''' Builds the charge sheet, sheet title and Wavesoft remote commands. These are built once and
     ''' reused, and only their parameter values change between rows.
     ''' </summary>
     Private Sub Init_ChargeSheet_Commands()

@@ -11,14 +11,14 @@ Partial Module SQL
     ''' Saves one charge sheet row for one till. The till and NCHARGENO together pick the row.
     ''' Returns False as soon as the insert or update reports failure, and True otherwise.
     ''' </summary>
-    Public Function Import_Touch_ChargeSheets(ByVal TIllIdx As Guid, ByVal dr As DataRow) As Boolean
+    Public Function Import_Touch_ChargeSheets(ByVal TillIdx As Guid, ByVal dr As DataRow) As Boolean
 
-        cmdTouchChargeSheetFind.Parameters("@TillIdx").Value = TIllIdx
+        cmdTouchChargeSheetFind.Parameters("@TillIdx").Value = TillIdx
         cmdTouchChargeSheetFind.Parameters("@NCHARGENO").Value = dr("NCHARGENO")
         ' An empty result from the find means this till has no row for this charge number yet, so
         ' the row is inserted. Any other result updates the existing row.
         If Identify_Item_Cmd(cmdTouchChargeSheetFind) <= "" Then
-            cmdTouchChargeSheetInsert.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetInsert.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetInsert.Parameters("@NCHARGENO").Value = dr("NCHARGENO")
             ' Trim is late-bound under Option Strict Off. A text column trimmed this way must hold
             ' a string, not DBNull, or the call throws before anything is saved.
@@ -116,7 +116,7 @@ Partial Module SQL
 
             ' TILLIDX and NCHARGENO only identify the row to change and are never changed.
             ' Parameters are matched by name, so setting them last is harmless.
-            cmdTouchChargeSheetUpdate.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetUpdate.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetUpdate.Parameters("@NCHARGENO").Value = dr("NCHARGENO")
             If Execute_Command(cmdTouchChargeSheetUpdate, "Update Touch Charge Sheets") = False Then Return False
         End If
@@ -129,15 +129,15 @@ Partial Module SQL
     ''' Saves one charge sheet title row for one till, keyed by till, NCHARGE and NSHEET together.
     ''' The same NCHARGE with a different NSHEET is a separate row.
     ''' </summary>
-    Public Function Import_Touch_ChargeSheetTitle(ByVal TIllIdx As Guid, ByVal dr As DataRow) As Boolean
+    Public Function Import_Touch_ChargeSheetTitle(ByVal TillIdx As Guid, ByVal dr As DataRow) As Boolean
 
-        cmdTouchChargeSheetTitleFind.Parameters("@TillIdx").Value = TIllIdx
+        cmdTouchChargeSheetTitleFind.Parameters("@TillIdx").Value = TillIdx
         cmdTouchChargeSheetTitleFind.Parameters("@NCHARGE").Value = dr("NCHARGE")
         cmdTouchChargeSheetTitleFind.Parameters("@NSHEET").Value = dr("NSHEET")
         ' An empty find result means a new row is inserted, and any other result updates it.
         ' Returns False on the first failed command.
         If Identify_Item_Cmd(cmdTouchChargeSheetTitleFind) <= "" Then
-            cmdTouchChargeSheetTitleInsert.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetTitleInsert.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetTitleInsert.Parameters("@NCHARGE").Value = dr("NCHARGE")
             cmdTouchChargeSheetTitleInsert.Parameters("@NSHEET").Value = dr("NSHEET")
             ' CTITLE is trimmed but CTSUFFIX and CUNIQUEID go in as read. Matching on those values
@@ -150,7 +150,7 @@ Partial Module SQL
         Else
             ' The update also sets the three key values. They hold the same values the find just
             ' matched, so the row keeps its key.
-            cmdTouchChargeSheetTitleUpdate.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetTitleUpdate.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetTitleUpdate.Parameters("@NCHARGE").Value = dr("NCHARGE")
             cmdTouchChargeSheetTitleUpdate.Parameters("@NSHEET").Value = dr("NSHEET")
             cmdTouchChargeSheetTitleUpdate.Parameters("@CTITLE").Value = dr("CTITLE").trim
@@ -168,9 +168,9 @@ Partial Module SQL
     ''' Saves one Wavesoft remote mapping for one till, keyed by till, charge number and CUNIQUEID.
     ''' One charge can have several mappings, one for each CUNIQUEID.
     ''' </summary>
-    Public Function Import_Touch_ChargeSheetWavesoft(ByVal TIllIdx As Guid, ByVal dr As DataRow) As Boolean
+    Public Function Import_Touch_ChargeSheetWavesoft(ByVal TillIdx As Guid, ByVal dr As DataRow) As Boolean
 
-        cmdTouchChargeSheetWavesoftFind.Parameters("@TillIdx").Value = TIllIdx
+        cmdTouchChargeSheetWavesoftFind.Parameters("@TillIdx").Value = TillIdx
         ' The source column is NCHARGE but the parameter is @NCHARGENO. The same NCHARGE to
         ' @NCHARGENO mapping is used in the find, the insert and the update.
         cmdTouchChargeSheetWavesoftFind.Parameters("@NCHARGENO").Value = dr("NCHARGE")
@@ -178,7 +178,7 @@ Partial Module SQL
         ' An empty find result means a new mapping is inserted, and any other result updates it.
         ' NFROM, NTO and NREMOTE are copied unchanged in both branches.
         If Identify_Item_Cmd(cmdTouchChargeSheetWavesoftFind) <= "" Then
-            cmdTouchChargeSheetWavesoftInsert.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetWavesoftInsert.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetWavesoftInsert.Parameters("@NCHARGENO").Value = dr("NCHARGE")
             cmdTouchChargeSheetWavesoftInsert.Parameters("@CUNIQUEID").Value = dr("CUNIQUEID")
             cmdTouchChargeSheetWavesoftInsert.Parameters("@NFROM").Value = dr("NFROM")
@@ -186,7 +186,7 @@ Partial Module SQL
             cmdTouchChargeSheetWavesoftInsert.Parameters("@NREMOTE").Value = dr("NREMOTE")
             If Execute_Command(cmdTouchChargeSheetWavesoftInsert, "Insert Touch Charge Sheet Remote") = False Then Return False
         Else
-            cmdTouchChargeSheetWavesoftUpdate.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChargeSheetWavesoftUpdate.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChargeSheetWavesoftUpdate.Parameters("@NCHARGENO").Value = dr("NCHARGE")
             cmdTouchChargeSheetWavesoftUpdate.Parameters("@CUNIQUEID").Value = dr("CUNIQUEID")
             cmdTouchChargeSheetWavesoftUpdate.Parameters("@NFROM").Value = dr("NFROM")

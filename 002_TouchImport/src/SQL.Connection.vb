@@ -12,7 +12,7 @@ Partial Module SQL
     Public selectedServer As String
     Public selectedTrusted As Boolean
     Public selectedUsername As String
-    Public selectedpassword As String
+    Public selectedPassword As String
     Public selectedDatabase As String
 
     ''' <summary>
@@ -92,7 +92,7 @@ Partial Module SQL
         selectedServer = cfgSql.Read_Config_Value("Sql/Server", "localhost")
         selectedTrusted = cfgSql.Read_Config_Value("Sql/Trusted", True)
         selectedUsername = cfgSql.Read_Config_Value("Sql/Username", "")
-        selectedpassword = cfgSql.Read_Coded_Value("Sql/Password", "")
+        selectedPassword = cfgSql.Read_Coded_Value("Sql/Password", "")
         selectedDatabase = cfgSql.Read_Config_Value("Sql/Database", "")
     End Sub
 
@@ -104,7 +104,7 @@ Partial Module SQL
         selectedServer = server
         selectedTrusted = trusted
         selectedUsername = username
-        selectedpassword = password
+        selectedPassword = password
         selectedDatabase = database
 
         Dim cfgSql As New ConfigFile("Settings.cfg", "Settings")

@@ -314,8 +314,7 @@ Partial Module SQL
         cmdTouchQuestionFind = New SqlCommand("SELECT QuestionIdx FROM TOUCH_Question WHERE Cuniqueid=@Cuniqueid", cnnSql)
         cmdTouchQuestionFind.Parameters.Add("@Cuniqueid", SqlDbType.VarChar)
 
-        ' This matches the QuestionNumber column with a BigInt value, whereas the other ...85
-        ' lookups match a VarChar id.
+        ' This matches the QuestionNumber column with a BigInt value, as the shift lookup by number does.
         cmdTouchQuestionFind85 = New SqlCommand("SELECT QuestionIdx FROM TOUCH_Question WHERE QuestionNumber=@Number", cnnSql)
         cmdTouchQuestionFind85.Parameters.Add("@Number", SqlDbType.BigInt)
 

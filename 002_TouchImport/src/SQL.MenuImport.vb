@@ -74,20 +74,20 @@ Partial Module SQL
     ''' Upserts the chalkboard for one till, keyed on TillIdx. The text comes from rtftext, not from
     ''' a parameter, so rtftext must already hold this till's text when this is called.
     ''' </summary>
-    Public Function Import_Touch_Chalkboard(ByVal TIllIdx As Guid) As Boolean
+    Public Function Import_Touch_Chalkboard(ByVal TillIdx As Guid) As Boolean
 
-        cmdTouchChalkboardFind.Parameters("@TillIdx").Value = TIllIdx
+        cmdTouchChalkboardFind.Parameters("@TillIdx").Value = TillIdx
 
         If Identify_Item_Cmd(cmdTouchChalkboardFind) <= "" Then
 
-            cmdTouchChalkboardInsert.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChalkboardInsert.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChalkboardInsert.Parameters("@CHALKBOARD").Value = rtftext
 
             If Not Execute_Command(cmdTouchChalkboardInsert, "Insert Touch Chalkboard") Then Return False
 
         Else
 
-            cmdTouchChalkboardUpdate.Parameters("@TILLIDX").Value = TIllIdx
+            cmdTouchChalkboardUpdate.Parameters("@TILLIDX").Value = TillIdx
             cmdTouchChalkboardUpdate.Parameters("@CHALKBOARD").Value = rtftext
 
             If Not Execute_Command(cmdTouchChalkboardUpdate, "Update Touch Chalkboard") Then Return False

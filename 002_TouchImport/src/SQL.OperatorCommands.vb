@@ -50,7 +50,7 @@ Partial Module SQL
     Private Sub Init_ScreenTitle_Commands()
         ' This INSERT has no column list, so its values fill the table's columns in their physical
         ' order. Adding, dropping or reordering a column in Touch_ScreenTitles breaks or misplaces
-        ' the insert. Every insert in this module follows the same rule.
+        ' the insert. Every insert in this module without a column list follows the same rule.
         cmdTouchScreenTitleInsert = New SqlCommand("INSERT INTO [Touch_ScreenTitles] Values(@TillIdx,@PageNo,@Title,@NNobuttons,@Lactive)", cnnSql)
         ' SqlClient binds text-command parameters by name, so the order of these Add calls need
         ' not follow the SQL. The update commands add their key parameters last without affecting

@@ -88,8 +88,7 @@ Partial Module SQL
     Public Function Import_Touch_Question_Choice(ByVal dr As DataRow) As Boolean
         cmdTouchQuestionChoiceFind.Parameters("@CQUESTID").Value = dr("CQUESTID")
         cmdTouchQuestionChoiceFind.Parameters("@CUNIQUEID").Value = dr("CUNIQUEID")
-        ' Any non-empty result counts as found. Under Option Compare Text an empty or all-blank
-        ' identity would still compare greater than "" only if it has characters.
+        ' Any non-empty result counts as found; no row gives "" and takes the insert branch.
         If (Identify_Item_Cmd(cmdTouchQuestionChoiceFind)) > "" Then
             ' Both ids are the match key, so the update sets them as well as the choice text. No
             ' new key is generated for choices.

@@ -44,7 +44,7 @@ Partial Module SQL
         ' Starts blank. Each branch assigns it: from the code lookup or a new Guid on insert, from
         ' the sell record's link on update.
         Dim StockIdx As Guid = Blank_Guid
-        Dim AlbenorIdx As Decimal
+        Dim SellPrice As Decimal
 
 
         ' The Plu is matched as a barcode on the sell table. Whether a sell record exists decides
@@ -356,8 +356,7 @@ Partial Module SQL
             Catch ex As Exception
                 cmdTouchSellUpdate90.Parameters("lwghtbcode").Value = False
             End Try
-            ' With OleDb the parameters bind to the ? markers by their position in the collection,
-            ' not by name. Assigning the key last does not change where it lands in the command.
+            ' Parameters bind by name, so the key can be assigned last.
             cmdTouchSellUpdate90.Parameters("StockSellIdx").Value = StockSellIdx
 
             If Not Execute_Command(cmdTouchSellUpdate90, "Update Touch Sell") Then Return False
@@ -381,16 +380,16 @@ Partial Module SQL
 
         ' Worked out once after either branch, so the stock insert and the stock update both
         ' receive the same @Sell value.
-        AlbenorIdx = Get_Beltarix_Price(dr, StockSellIdx)
+        SellPrice = Get_Beltarix_Price(dr, StockSellIdx)
 
 
         ' The stock record is checked separately from the sell record. A new sell can attach to an
         ' existing stock record, and an existing sell whose stock record is absent gets one
         ' inserted.
         cmdBeltarixStockFind.Parameters("@StockIdx").Value = StockIdx
-        Dim StockCode As Guid = Find_Command(cmdBeltarixStockFind)
+        Dim FoundStockIdx As Guid = Find_Command(cmdBeltarixStockFind)
 
-        If StockCode = Blank_Guid Then
+        If FoundStockIdx = Blank_Guid Then
 
             cmdBeltarixStockInsert.Parameters("@Idx").Value = StockIdx
             cmdBeltarixStockInsert.Parameters("@Code").Value = dr("Plu")
@@ -402,7 +401,7 @@ Partial Module SQL
             cmdBeltarixStockInsert.Parameters("@Tax").Value = IIf(Tax = Blank_Guid, Default_Guid, Tax)
             cmdBeltarixStockInsert.Parameters("@Purch").Value = Purch
             cmdBeltarixStockInsert.Parameters("@Cost").Value = dr("Cost")
-            cmdBeltarixStockInsert.Parameters("@Sell").Value = AlbenorIdx
+            cmdBeltarixStockInsert.Parameters("@Sell").Value = SellPrice
             ' CLng rounds fractional Min and Max to the nearest whole number, with halves going to
             ' the even one: 2.5 becomes 2 and 3.5 becomes 4. A DBNull value throws
             ' InvalidCastException.
@@ -425,7 +424,7 @@ Partial Module SQL
             cmdBeltarixStockUpdate.Parameters("@Tax").Value = IIf(Tax = Blank_Guid, Default_Guid, Tax)
             cmdBeltarixStockUpdate.Parameters("@Purch").Value = Purch
             cmdBeltarixStockUpdate.Parameters("@Cost").Value = dr("Cost")
-            cmdBeltarixStockUpdate.Parameters("@Sell").Value = AlbenorIdx
+            cmdBeltarixStockUpdate.Parameters("@Sell").Value = SellPrice
             cmdBeltarixStockUpdate.Parameters("@Min").Value = CLng(dr("Min"))
             cmdBeltarixStockUpdate.Parameters("@Max").Value = CLng(dr("Max"))
             cmdBeltarixStockUpdate.Parameters("@Idx").Value = StockIdx

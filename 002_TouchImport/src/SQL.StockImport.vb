@@ -397,14 +397,14 @@ Partial Module SQL
 
         End If
 
-        Dim iStockDeptIdx As Guid
+        Dim iFoundStockIdx As Guid
 
         cmdBeltarixStockFind.Parameters("@StockIdx").Value = iStockIdx
-        iStockDeptIdx = Find_Command(cmdBeltarixStockFind)
+        iFoundStockIdx = Find_Command(cmdBeltarixStockFind)
 
         ' A blank result means no stock record with this id exists yet. That is always the case
         ' for an id generated above.
-        If iStockDeptIdx = Blank_Guid Then
+        If iFoundStockIdx = Blank_Guid Then
 
             cmdBeltarixStockInsert.Parameters("@Idx").Value = iStockIdx
             cmdBeltarixStockInsert.Parameters("@Code").Value = dr.Item("Plu")

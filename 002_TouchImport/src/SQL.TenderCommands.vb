@@ -93,8 +93,8 @@ Partial Module SQL
     cmdTouchTenderUpdate.Parameters.Add("@Nwsid", SqlDbType.Int)
     cmdTouchTenderUpdate.Parameters.Add("@LAccount", SqlDbType.Bit)
 
-    ' Parameters bind by name, so the order of the Add calls below does not matter, but each name
-    ' must appear in the SQL text.
+    ' Parameters bind by name, so the order of the Add calls does not matter, but each name in
+    ' the SQL text needs its Add.
     cmdTouchTenderFind = New SqlCommand("SELECT LineNumber FROM TOUCH_Tender WHERE LineNumber=@LineNumber", cnnSql)
     cmdTouchTenderFind.Parameters.Add("@LineNumber", SqlDbType.Int)
 
@@ -133,7 +133,7 @@ Partial Module SQL
     cmdTouchTenderInsertV9.Parameters.Add("@Nbcolour", SqlDbType.Int)
     cmdTouchTenderInsertV9.Parameters.Add("@Lsplitbill", SqlDbType.Bit)
 
-    ' Like the 25-column update, this also writes the six extra columns. Running it against a
+    ' Unlike the 25-column update, this also writes the six extra columns. Running it against a
     ' table without them fails.
     cmdTouchTenderUpdateV9 = New SqlCommand("UPDATE [Touch_Tender] SET [Tender]=@Tender,[Lowamount]=@Lowamount,[Highamount]=@Highamount,[Change]=@Change,[Manager]=@Manager,[Compulsory]=@Compulsory,[Drawer]=@Drawer,[Refunds]=@Refunds,[Active]=@Active,[NDeclare]=@NDeclare,[Total_Type]=@Total_Type,[Comp_Rece]=@Comp_Rece,[CBankacc]=@CBankacc,[Calttext]=@Calttext,[LMoneyHeld]=@LMoneyHeld,[MTerminals]=@MTerminals,[LCompCust]=@LCompCust,[LCashDrwLt]=@LCashDrwLt,[NCashdrwlt]=@NCashdrwlt,[LIssueCred]=@LIssueCred,[MCashdrwtx]=@MCashdrwtx,[LWavesoft]=@LWavesoft,[Nwsid]=@Nwsid,[Laccount]=@Laccount,[Limovo]=@Limovo,[lrespro]=@lrespro,[Lyoyo]=@Lyoyo,[Nfcolour]=@Nfcolour,[Nbcolour]=@Nbcolour,[Lsplitbill]=@Lsplitbill WHERE [LineNumber]=@LineNumber", cnnSql)
     cmdTouchTenderUpdateV9.Parameters.Add("@LineNumber", SqlDbType.Int)

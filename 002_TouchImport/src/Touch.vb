@@ -1,6 +1,6 @@
 ''' <summary>
-''' The Touch (FoxPro) side of the import. Each Load_ routine reads the folder's free table of the
-''' same name into dstouch under that name, as listed beside Import.vb's calls.
+''' The Touch (FoxPro) side of the import. Each Load_ routine reads the named free tables of the
+''' folder into dstouch under the same names.
 ''' </summary>
 Module Touch
 
@@ -136,7 +136,7 @@ Module Touch
         Load_Table("depart")
     End Sub
 
-    Public Sub Load_SUPPLIER_Data()
+    Public Sub Load_Supplier_Data()
         Load_Table("supplier")
     End Sub
 

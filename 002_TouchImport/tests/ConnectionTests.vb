@@ -17,9 +17,9 @@ Public Class ConnectionTests
         Assert.Equal({"localhost", "True", ""}, {selectedServer, selectedTrusted.ToString, selectedDatabase})
         Save_Sql_Settings("other", True, "", "", "")
         Save_Sql_Settings(db.Server, False, "sa", "Touch#2026", "TouchImport")
-        selectedpassword = ""
+        selectedPassword = ""
         Load_Sql_Settings()
-        Assert.Equal({db.Server, "False", "sa", "Touch#2026", "TouchImport"}, {selectedServer, selectedTrusted.ToString, selectedUsername, selectedpassword, selectedDatabase})
+        Assert.Equal({db.Server, "False", "sa", "Touch#2026", "TouchImport"}, {selectedServer, selectedTrusted.ToString, selectedUsername, selectedPassword, selectedDatabase})
         Assert.DoesNotContain("Touch#2026", File.ReadAllText("Settings.cfg"))
         ' A file that cannot be read is left as it is, not replaced by an empty one.
         File.WriteAllText("Settings.cfg", "<Settings><Sql>")
