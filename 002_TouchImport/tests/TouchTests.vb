@@ -116,40 +116,21 @@ End Class
 ''' </summary>
 <Collection("SqlServer")>
 Public Class TouchImportRunTests
-    Implements IDisposable
-    Private ReadOnly db As SqlServerFixture
-    Private ReadOnly sFolder As String = Path.Combine(Path.GetTempPath(), "touch-" & Guid.NewGuid().ToString("N"))
+    Inherits CategoryTestBase
 
     Public Sub New(fixture As SqlServerFixture)
-        db = fixture
-        Directory.CreateDirectory(sFolder)
-        Open_Log()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Close_Log()
-        Directory.Delete(sFolder, True)
+        MyBase.New(fixture)
     End Sub
 
     <Fact>
     Public Sub Import_Postsale_Adds_The_Comments_Once()
-        Using t = FoxPro.Table.Create(Path.Combine(sFolder, "Post_Comments"), "COMMENT C(40)")
-            t.Append("Thank you")
-            t.Append("See you soon")
-        End Using
-        Init_Touch(sFolder)
-        dstouch = New DataSet
-        Assert.True(Open_Foxpro())
-        Init_Sql(db.Server, False, SqlServerFixture.User, SqlServerFixture.Password, SqlServerFixture.Database)
-        Assert.True(Open_Sql())
+        Make("Post_Comments", "COMMENT C(40)", {"Thank you"}, {"See you soon"})
         ' The default instance Import.vb writes to.
         Dim frmStatus = Global.TouchImport.My.MyProject.Forms.Status
         frmStatus.Init()
         Import_Postsale()
         Dim sLines() As String = CType(frmStatus.Controls("ListBox1"), Windows.Forms.ListBox).Items.Cast(Of String).ToArray
         Import_Postsale()
-        Close_Sql()
-        Close_Foxpro()
         frmStatus.Dispose()
         Assert.Equal({"Importing Beltarix Pos", "Loading Post Sale Comments .. 2 loaded", "Importing Post Sale Comments....Complete"}, sLines)
         Using c As New SqlClient.SqlConnection(db.ConnectionString)
