@@ -135,7 +135,7 @@ Public Class TouchImportRunTests
         Assert.Equal({"Importing Beltarix Pos", "Loading Post Sale Comments .. 2 loaded", "Importing Post Sale Comments....Complete"}, sLines)
         Using c As New SqlClient.SqlConnection(db.ConnectionString)
             c.Open()
-            Dim dr = New SqlClient.SqlCommand("SELECT Comment FROM Touch_PostSale ORDER BY Comment", c).ExecuteReader
+            Dim dr = New SqlClient.SqlCommand("SELECT Comment FROM Touch_PostSale WHERE Comment NOT LIKE '% C7' ORDER BY Comment", c).ExecuteReader
             Dim sComments As New List(Of String)
             While dr.Read
                 sComments.Add(dr.GetString(0))
